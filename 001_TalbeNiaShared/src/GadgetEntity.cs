@@ -2,6 +2,7 @@ using System;
 using System.Data;
 using System.Drawing;
 using System.Diagnostics;
+using GadgetImages = TalbeNia.Shared.Properties.Resources;
 
 namespace TalbeNia.Shared
 {

@@ -66,7 +66,7 @@ namespace TalbeNia.Shared
             {
                 if (GetFileType(thisPath) != "Application")
                 {
-                    return;
+                    continue;
                 }
 
                 cultureKey = GetCultureKey(thisPath);

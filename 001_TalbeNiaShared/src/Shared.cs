@@ -173,7 +173,8 @@ namespace TalbeNia.Shared
 		ComSendNum = 0,
 		ComRcvNum = 1,
 		OutdoorNum = 2,
-		IndoorNum = 3
+		IndoorNum = 3,
+		ModelNum = 4
 	}
 
 	public enum IndoorOptionModeType
@@ -238,7 +239,10 @@ namespace TalbeNia.Shared
         ErrorcodeHistoryPacket,
         KeyOperationHistoryPacket,
         KeyResetHistoryPacket,
-		RefrigerantResult
+		RefrigerantResult,
+        EEPROM0x11,
+        EEPROM0x31,
+        EEPROM0xF6
 	}
 
 	public enum ReplayActionType
@@ -337,7 +341,10 @@ namespace TalbeNia.Shared
     {
         ErrorCodeHistory = 0,
         KeyOperationHistory = 1,
-        KeyResetHistory = 2
+        KeyResetHistory = 2,
+        EEPROMStart0x11 = 3,
+        EEPROMStart0x31 = 4,
+        EEPROMStart0xF6 = 5
     }
 
     /// <summary>

@@ -21,6 +21,7 @@ namespace TalbeNia.Shared
         private static bool _isLogging = false;
         private static SystemLogger instance;
         private static TextWriterTraceListener _consoleTraceListener;
+        private static TextWriterTraceListener _logWriter;
         private static System.Timers.Timer _timer;
         private static DateTime _startTime;
 
@@ -83,9 +84,9 @@ namespace TalbeNia.Shared
 
             Stream logFileStream = File.Create(logFilePath);
 
-            TextWriterTraceListener logWriter = new TextWriterTraceListener(logFileStream);
+            _logWriter = new TextWriterTraceListener(logFileStream);
 
-            Trace.Listeners.Add(logWriter);
+            Trace.Listeners.Add(_logWriter);
             _isLogging = true;
 
             AsyncRemoveExpiredFiles remover = new AsyncRemoveExpiredFiles(RemoveExpiredFiles);
@@ -100,10 +101,9 @@ namespace TalbeNia.Shared
                 return;
 
             Trace.Flush();
-            // Removes index 1, assuming index 0 is the default listener and index 1 is the file
-            // listener; Clear then drops every listener, including the console mirror.
-            Trace.Listeners.RemoveAt(1);
-            Trace.Listeners.Clear();
+            // Only the file listener goes; its stream is closed so the next Start opens a new file.
+            Trace.Listeners.Remove(_logWriter);
+            _logWriter.Close();
 
             _isLogging = false;
             FreeConsole();  // 프로그램 종료시 콘솔창 CLOSE
@@ -133,6 +133,11 @@ namespace TalbeNia.Shared
 
             if (showMessage)
                 MessageBox.Show(message.ToString());
+        }
+
+        public static void WriteLine(string userMessage)
+        {
+            WriteLine(userMessage, false);
         }
 
         public static void WriteLine(string userMessage, bool showMessage)

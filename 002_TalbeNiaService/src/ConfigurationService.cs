@@ -367,15 +367,15 @@ namespace TalbeNia.Service
         {
             uint diskSerial = UserAuthentication.GetVolumeSerial("C");
             string registryKey = (string)ConfigurationRegistry.GetData("SetInfo", "UserKey");
-            uint encryptedKey = UserAuthentication.EncryptByTripleXor(diskSerial, CRYPTO_METHOD.Register);
+            uint encryptedKey = UserAuthentication.EncryptByTripleXor(diskSerial, CRYPTO_METHOD.PC_ENCRYPT);
             // The stored key must equal the encrypted C: volume serial written as 8 uppercase hex
             // digits. Anything else, including no key at all, gives User.
             if (registryKey != null && registryKey == string.Format("{0,8:X8}", encryptedKey))
             {
-                return UserInfo.Administrator;
+                return UserInfo.Advanced;
             }
 
-            return UserInfo.User;
+            return UserInfo.General;
         }
 
         private int DeterminePort()

@@ -41,7 +41,7 @@ namespace TalbeNia.Service
             // This is the last step of the chain: error codes, then key operations, then key
             // resets. Clearing the receive type before raising the finished state means listeners
             // see the link idle.
-            ServiceManager.CommunicationService.ReceivePacketType = ReceivePacketType.None;
+            ServiceManager.CommunicationService.ReceivePacketType = ReceivePacketType.GeneralPacket;
             if (StateChanged != null)
             {
                 StateChanged(this, new DeviceErrorHistoryStateEventArgs(DeviceErrorHistoryServiceState.EepromRecordDownloadFinished, _eepromHistories));
@@ -88,7 +88,7 @@ namespace TalbeNia.Service
             }
             // Only once the key modes are filled is the reset history requested. Its handler reads
             // _eepromHistories[0], so this order must be kept.
-            ServiceManager.CommunicationService.ReceivePacketType = ReceivePacketType.None;
+            ServiceManager.CommunicationService.ReceivePacketType = ReceivePacketType.GeneralPacket;
             ServiceManager.CommunicationService.SendKeyResetHistory();
         }
 
@@ -130,7 +130,7 @@ namespace TalbeNia.Service
 
                     _eepromHistories.Add(his);
                 }
-                ServiceManager.CommunicationService.ReceivePacketType = ReceivePacketType.None;
+                ServiceManager.CommunicationService.ReceivePacketType = ReceivePacketType.GeneralPacket;
                 ServiceManager.CommunicationService.SendKeyOperationHistory();
             }
             catch (Exception)
@@ -457,7 +457,7 @@ namespace TalbeNia.Service
                 _requestTimeoutTimer = null;
                 // The receive type is switched to EEPROM before the backup files open, so incoming
                 // packets are routed for saving.
-                ServiceManager.CommunicationService.ReceivePacketType = ReceivePacketType.EEPROM;
+                ServiceManager.CommunicationService.ReceivePacketType = ReceivePacketType.ErrorHistoryPacket;
                 // In report wizard mode, data goes to BissData.dat in the record folder, keyed by
                 // the current project. Otherwise backup uses BaseInfo, which must be set before
                 // the request.
@@ -479,7 +479,7 @@ namespace TalbeNia.Service
             }
             else if (!e.Boolean)
             {
-                ServiceManager.CommunicationService.ReceivePacketType = ReceivePacketType.None;
+                ServiceManager.CommunicationService.ReceivePacketType = ReceivePacketType.GeneralPacket;
 
                 _errorHistoryFileBackup.CloseExcelFile();
                 _errorHistoryFileBackup.CloseRawDataFile();
@@ -508,7 +508,7 @@ namespace TalbeNia.Service
             }
             else if (!e.Boolean)
             {
-                ServiceManager.CommunicationService.ReceivePacketType = ReceivePacketType.None;
+                ServiceManager.CommunicationService.ReceivePacketType = ReceivePacketType.GeneralPacket;
 
                 if (StateChanged != null)
                 {

@@ -69,9 +69,9 @@ namespace TalbeNia.Service
             _dataSet = new ReportDataSet();
             // Template rows carry string keys and protocol IDs; they are localised and filled once
             // in InitSetDataTable, so that call must follow both ReadXml calls.
-            _dataSet.ReadXml(Application.StartupPath + @".\Projects\RuleScript\ReportDataSetTemplate.xml");
+            _dataSet.ReadXml(Application.StartupPath + @"\Projects\RuleScript\ReportDataSetTemplate.xml");
             _testRunResultDataSet = new TestRunResultDataSet();
-            _testRunResultDataSet.ReadXml(Application.StartupPath + @".\Projects\RuleScript\TestRunResultDataSetTemplate.xml");
+            _testRunResultDataSet.ReadXml(Application.StartupPath + @"\Projects\RuleScript\TestRunResultDataSetTemplate.xml");
 
             InitSetDataTable();
 
@@ -378,14 +378,14 @@ namespace TalbeNia.Service
                     string strValue = "-";
                     switch(e.DataEntity.Type)
                     {                       
-                        case DataEntityType.Measure:
+                        case DataEntityType.NUMERIC:
                             // Measures show at most one decimal place, so 23.46 becomes "23.5" and
                             // 23.0 becomes "23".
                             strValue = string.Format("{0:0.#}", e.DataEntity.Data);                        
                             break;
-                        case DataEntityType.Text:
-                        case DataEntityType.Combo:
-                        case DataEntityType.Input:
+                        case DataEntityType.MASK:
+                        case DataEntityType.LIST:
+                        case DataEntityType.BOOL:
                             strValue = e.DataEntity.Data.ToString();                            
                             break;
                     }

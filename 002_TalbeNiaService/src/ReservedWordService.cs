@@ -77,11 +77,11 @@ namespace TalbeNia.Service
                 // Convert.ToInt16 throws OverflowException for addresses outside -32768..32767.
                 entityName = "#COMM_SND_" + Convert.ToString(Convert.ToInt16(senderAddress), 10);
                 UpdateDataEntity(senderUnit.CommSNDNum, senderAddress, destAddress, entityName,
-                    senderUnit.DeviceType, e.TimeStamp, MeasureType.NONE);
+                    senderUnit.DeviceType, e.TimeStamp, MeasureType.None);
 
                 // sum
-                UpdateDataEntity(ServiceManager.DeviceUnitService.GetSumValues(DeviceUnitValueType.CommSND, senderUnit.DeviceType), senderAddress, destAddress, "#SUM_#COMM_SND_" + senderUnit.DeviceType,
-                    senderUnit.DeviceType, e.TimeStamp, MeasureType.NONE);
+                UpdateDataEntity(ServiceManager.DeviceUnitService.GetSumValues(DeviceUnitValueType.ComSendNum, senderUnit.DeviceType), senderAddress, destAddress, "#SUM_#COMM_SND_" + senderUnit.DeviceType,
+                    senderUnit.DeviceType, e.TimeStamp, MeasureType.None);
             }
             if (ServiceManager.DeviceUnitService.HasDevice(destAddress))
             {
@@ -89,11 +89,11 @@ namespace TalbeNia.Service
                 destUnit.CommRCVNum++;
 
                 entityName = "#COMM_RCV_" + Convert.ToString(Convert.ToInt16(destAddress), 10);
-                UpdateDataEntity(destUnit.CommRCVNum, senderAddress, destAddress, entityName, destUnit.DeviceType, e.TimeStamp, MeasureType.NONE);
+                UpdateDataEntity(destUnit.CommRCVNum, senderAddress, destAddress, entityName, destUnit.DeviceType, e.TimeStamp, MeasureType.None);
 
                 // sum
-                UpdateDataEntity(ServiceManager.DeviceUnitService.GetSumValues(DeviceUnitValueType.CommRCV, destUnit.DeviceType), senderAddress, destAddress, "#SUM_#COMM_RCV_" + destUnit.DeviceType,
-                    destUnit.DeviceType, e.TimeStamp, MeasureType.NONE);
+                UpdateDataEntity(ServiceManager.DeviceUnitService.GetSumValues(DeviceUnitValueType.ComRcvNum, destUnit.DeviceType), senderAddress, destAddress, "#SUM_#COMM_RCV_" + destUnit.DeviceType,
+                    destUnit.DeviceType, e.TimeStamp, MeasureType.None);
             }
         }
 
@@ -147,7 +147,7 @@ namespace TalbeNia.Service
             {
                 id = "#" + deviceType;
                 deviceTotalNum = ServiceManager.DeviceUnitService.DeviceGroups[deviceType].Count;
-                UpdateDataEntity(deviceTotalNum, senderAddress, 0, id, deviceType, timeStamp, MeasureType.NONE);
+                UpdateDataEntity(deviceTotalNum, senderAddress, 0, id, deviceType, timeStamp, MeasureType.None);
             }
             // sum
             foreach (Dictionary<int, double> dictionary in _sumOfEntityValuesDictionary.Values)

@@ -658,13 +658,13 @@ namespace TalbeNia.Service
 
             switch (valueType)
             {
-                case DeviceUnitValueType.CommunicationRCV:
+                case DeviceUnitValueType.ComRcvNum:
                     foreach (DeviceUnit dv in _deviceGroups[deviceType])
                     {
                         sum += dv.CommRCVNum;
                     }
                     break;
-                case DeviceUnitValueType.CommunicationSND:
+                case DeviceUnitValueType.ComSendNum:
                     foreach (DeviceUnit dv in _deviceGroups[deviceType])
                     {
                         sum += dv.CommSNDNum;

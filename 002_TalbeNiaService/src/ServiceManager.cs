@@ -232,7 +232,7 @@ namespace TalbeNia.Service
         public static void EndProject()
         {
             // Backup and record stopping apply only to an open link; Close is called either way.
-            if (CommunicationService.Status == CommunicationStatus.Opened)
+            if (CommunicationService.Status == CommunicationStatus.Connected)
             {
                 CommunicationService.StopBackupData();
                 ExcelRecordService.Stop();

@@ -257,13 +257,13 @@ namespace TalbeNia.Controller
                         // This branch uses Request.OptionType, not the Must flags, to decide
                         // whether the product or installation general reply is expected. The two
                         // must agree, or the machine stops here.
-                        if ((Request.OptionType == IndoorOptionType.ProductOption) && 
+                        if ((Request.OptionType == IndoorOptionType.Product) && 
                             _resultPacket.Mode == ModeReceived && _resultPacket.Packet[4] == 0x01)
                         {
                             _state = IndoorOptionState.WriteProductGeneralReceived;
                             _nextState = IndoorOptionState.WriteProductExtend;
                         }
-                        else if ((Request.OptionType == IndoorOptionType.InstallationOption) &&
+                        else if ((Request.OptionType == IndoorOptionType.Installation) &&
                             _resultPacket.Mode == ModeReceived && _resultPacket.Packet[4] == 0x02)
                         {
                             _state = IndoorOptionState.WriteInstallGeneralReceived;

@@ -310,10 +310,10 @@ namespace TalbeNia.Controller
 
             switch (e.ChangeType)
             {
-                case ChangeType.ItemAdded:
+                case ChangeType.Added:
                     MakeGalleryItem(e.ChangedItem);
                     break;
-                case ChangeType.ItemRemoved:
+                case ChangeType.Removed:
                     break;
             }
         }

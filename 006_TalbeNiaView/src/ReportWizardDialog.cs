@@ -125,7 +125,7 @@ namespace TalbeNia.View
         
 		public void Initialize(bool isAutoCheckSupport)
 		{
-			_displayStage = ReportWizardDisplayStage.InstallationDialog;
+			_displayStage = ReportWizardDisplayStage.InstallationDisplay;
 			_isAutoCheckSupport = isAutoCheckSupport;
 			DisplayStageUI();
 
@@ -790,7 +790,7 @@ namespace TalbeNia.View
                 _ultraStatusBar.Panels["status"].Text = statusString + " : " + LocalText.GetInstance().GetAppText("Idiom_Completed");
                 _ultraStatusBar.Panels["description"].Text = descriptionString + " : " + LocalText.GetInstance().GetAppText("TestRun_State_Completed");
 			}
-			else if (AutoCheckModeState.RunningTest == state)
+			else if (AutoCheckModeState.Receiving == state)
 			{
                 _ultraStatusBar.Panels["status"].Text = statusString + " : " + LocalText.GetInstance().GetAppText("Idiom_Receiving");
                 _ultraStatusBar.Panels["description"].Text = descriptionString + " : " + LocalText.GetInstance().GetAppText("TestRun_State_Receving");
@@ -829,7 +829,7 @@ namespace TalbeNia.View
 			// stage value that matches none of the three leaves the area empty.
 			HideAllUIElement();
 
-			if (ReportWizardDisplayStage.InstallationDialog == _displayStage)
+			if (ReportWizardDisplayStage.InstallationDisplay == _displayStage)
 			{
 				_uiInstallationLabel.Text = "[  " + LocalText.GetInstance().GetAppText("DlgInstallReport_Installation") + "  ]";
 				this.Text = LocalText.GetInstance().GetAppText("DlgInstallReport_Installation");
@@ -837,7 +837,7 @@ namespace TalbeNia.View
 				_uiCancelButton.Show();
 				_uiNextButton.Show();
 			}
-			else if (ReportWizardDisplayStage.DeviceInformationDialog == _displayStage)
+			else if (ReportWizardDisplayStage.DeviceDisplay == _displayStage)
 			{
 				_uiInstallationLabel.Text = "[  " + LocalText.GetInstance().GetAppText("DlgInstallReport_Device") + "  ]";
 				this.Text = LocalText.GetInstance().GetAppText("DlgInstallReport_Device");
@@ -860,7 +860,7 @@ namespace TalbeNia.View
 					_uiCreateReportButton.Show();
 				}
 			}
-			else if (ReportWizardDisplayStage.AutoCheckResultDialog == _displayStage)
+			else if (ReportWizardDisplayStage.AutoCheckResult == _displayStage)
 			{
 				_uiInstallationLabel.Text = "[  " + LocalText.GetInstance().GetAppText("DlgInstallReport_AutoCheckResult") + "  ]";
 				this.Text = LocalText.GetInstance().GetAppText("DlgInstallReport_AutoCheckResult");
@@ -876,7 +876,7 @@ namespace TalbeNia.View
 		{
 			// Validation runs only when leaving the installation stage. The other stages advance
 			// without checks.
-			if (ReportWizardDisplayStage.InstallationDialog == _displayStage)
+			if (ReportWizardDisplayStage.InstallationDisplay == _displayStage)
 			{
                 DataRow[] rows = DataSource.SiteInfoTable.GetErrors();
 

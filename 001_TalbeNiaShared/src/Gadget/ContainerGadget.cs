@@ -47,5 +47,13 @@ namespace TalbeNia.Shared.Gadget
         }
 
         #endregion
+
+        public override GadgetBase Clone()
+        {
+            ContainerGadget temp = new ContainerGadget();
+            temp.ParentFrame = this.ParentFrame;
+
+            return temp;
+        }
     }
 }

@@ -156,7 +156,7 @@ namespace TalbeNia.Shared.Gadget
 
         private bool ValidRange(string protocolID, DataEntity dataEntity)
         {
-            if (_createCondition[protocolID].Contains(dataEntity.Data))
+            if (_createCondition[protocolID].Contains(Convert.ToDouble(dataEntity.Data)))
             {
                 _createResult[protocolID] = true;
                 return true;

@@ -96,7 +96,7 @@ namespace TalbeNia.Shared.Gadget
             XmlSchemaSet schemaSet = new XmlSchemaSet();
             // Every rule file must match the AirKitRuleSchema namespace and the schema file under
             // the program's Projects\RuleScript folder.
-            schemaSet.Add("urn:AirKitRuleSchema", Application.StartupPath + ".\\Projects\\RuleScript\\" + "AirKitRuleSchema.xsd");
+            schemaSet.Add("urn:AirKitRuleSchema", Application.StartupPath + "\\Projects\\RuleScript\\" + "AirKitRuleSchema.xsd");
 
             XmlReaderSettings settings = new XmlReaderSettings();
             settings.ValidationType = ValidationType.Schema;

@@ -181,5 +181,18 @@ namespace TalbeNia.Shared.Gadget
 
             OnGadgetChangedEvent();
         }
+
+        /// <summary>
+        /// Re-parses the gadget's element, so the copy gets fresh entities and its own table.
+        /// </summary>
+        public override GadgetBase Clone()
+        {
+            _parser.CurrentNavigator = _rootXml.Clone();
+
+            PairTableGadget temp = new PairTableGadget(_parser, _thisMetric);
+            temp.ParentFrame = this.ParentFrame;
+
+            return temp;
+        }
     }
 }

@@ -54,9 +54,15 @@ namespace TalbeNia.Shared.Gadget
 
         }
 
+        /// <summary>
+        /// The gadget's own element, kept so that Clone can parse it again.
+        /// </summary>
+        protected XPathNavigator _rootXml;
+
         public TableGadgetBase(DisplayRuleParser parser, Metric thisMetric)
             : base(parser, thisMetric)
         {
+            _rootXml = parser.CurrentNavigator.Clone();
             _dataSourceTable = new DataTable();
             _columnInfos = new List<ColumnInfo>();
 
