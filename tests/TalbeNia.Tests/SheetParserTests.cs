@@ -9,8 +9,6 @@ using Xunit;
 
 namespace TalbeNia.Tests
 {
-    // Changes the process's current directory and environment: tests that depend on them share this collection.
-    [Collection("CurrentDirectory")]
     public class SheetParserTests
     {
         [Fact]
