@@ -12,8 +12,7 @@ namespace TalbeNia.Tests
         [Fact]
         public void LocalTextReadsBothShippedTablesFromTheWorkingFolder()
         {
-            // The .lang files ship beside the program; LocalText reads the working folder.
-            Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
+            ProgramFolder.Enter();
             LocalText text = LocalText.GetInstance();
 
             Assert.Equal("Auto", text.GetDomainText("Idiom_OpAuto"));
