@@ -297,13 +297,13 @@ namespace TalbeNia.Shared
                             // space.
                             if (_dataEntity.Data is int)
                             {
-                                _value = Convert.ToDouble(_dataEntity.PresentData);
+                                _value = ToUserMetric(Convert.ToDouble(_dataEntity.PresentData));
                                 _valueForDisplay = _value.ToString();
 
                                 if (_isMetricShowed)
                                 {
-                                    // The symbol follows the user's chosen metric, not the
-                                    // entity's own unit.
+                                    // The symbol follows the user's chosen metric, which the
+                                    // value was converted to above.
                                     if (this._dataEntity.Unit == MeasureType.Celsius || this._dataEntity.Unit == MeasureType.Fahrenheit)
                                     {
                                         _valueForDisplay += Metric.ToString(this._thisMetric.Temperature);
@@ -320,7 +320,7 @@ namespace TalbeNia.Shared
                             }
                             else if (_dataEntity.Data is double)
                             {
-                                _value = Convert.ToDouble(_dataEntity.PresentData);
+                                _value = ToUserMetric(Convert.ToDouble(_dataEntity.PresentData));
                                 // One decimal, halves away from zero: 2.25 gives 2.3, and "0.#"
                                 // shows 3.0 as "3".
                                 _value = Math.Round((double)_value, 1, MidpointRounding.AwayFromZero);
@@ -402,6 +402,21 @@ namespace TalbeNia.Shared
                 }
             }
         }
+        /// <summary>
+        /// Converts a temperature from the entity's unit to the user's (Metric.Convert knows only
+        /// Celsius and Fahrenheit), to one decimal; any other value is returned as it is.
+        /// </summary>
+        private double ToUserMetric(double value)
+        {
+            MeasureType from = _dataEntity.Unit;
+            MeasureType to = _thisMetric.Temperature;
+            if (from != to && (from == MeasureType.Celsius || from == MeasureType.Fahrenheit) && (to == MeasureType.Celsius || to == MeasureType.Fahrenheit))
+            {
+                return Math.Round(Metric.Convert(from, to, value), 1, MidpointRounding.AwayFromZero);
+            }
+            return value;
+        }
+
         public override string ToString()
         {
             // A null value shows "-" whatever display text was set before.

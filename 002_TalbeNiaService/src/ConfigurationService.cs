@@ -134,7 +134,7 @@ namespace TalbeNia.Service
             _displayFilePath = "";
             _recordFilePath = "";
 
-            string fullVersion = Assembly.GetEntryAssembly().GetName().Version.ToString();
+            string fullVersion = (Assembly.GetEntryAssembly() ?? Assembly.GetExecutingAssembly()).GetName().Version.ToString();
             int lastIndex = fullVersion.LastIndexOf(".");
             _version = fullVersion.Substring(0, lastIndex);
 

@@ -144,7 +144,9 @@ namespace TalbeNia.Service
             {
                 // A new one-shot timer is made for each request. The Forms timer ticks on the UI
                 // thread, and the tick disposes it and reports RequestTimeout after 2000 ms unless
-                // the device's start signal stops it first.
+                // the device's start signal stops it first. A timer still pending from an earlier
+                // request is disposed (which stops it), so only one timer is ever running.
+                if (_requestTimeoutTimer != null) _requestTimeoutTimer.Dispose();
                 _requestTimeoutTimer = new System.Windows.Forms.Timer();
                 _requestTimeoutTimer.Interval = 2000;
                 _requestTimeoutTimer.Tick += (sender, e) =>
@@ -159,8 +161,8 @@ namespace TalbeNia.Service
                     }
                 };
                 _requestTimeoutTimer.Start();
-                // Rows are cleared before sending, so the tables hold only rows from this
-                // download. Columns are kept.
+                // Rows and indoor readings are cleared before sending, so the tables hold only
+                // rows from this download. Columns are kept.
                 ClearDataTableRow();
                 ServiceManager.CommunicationService.SendEepromErrorHistoryRequestPacket(_isReportWizard);
             }
@@ -170,6 +172,7 @@ namespace TalbeNia.Service
         {
             if (ServiceManager.CommunicationService.CanSendCommand)
             {
+                if (_requestTimeoutTimer != null) _requestTimeoutTimer.Dispose();
                 _requestTimeoutTimer = new System.Windows.Forms.Timer();
                 _requestTimeoutTimer.Interval = 2000;
                 // The backup model type is set to "None" for refrigerant downloads.
@@ -555,6 +558,7 @@ namespace TalbeNia.Service
             {
                 _outdoorEepromDataTable[i].Rows.Clear();
             }
+            IndoorHistories.Clear();
         }
 
         public BackupInfo BaseInfo

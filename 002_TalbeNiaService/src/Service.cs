@@ -786,6 +786,10 @@ namespace TalbeNia.Service
             DeviceUnit deviceUnit = _devices[e.DataEntity.SenderAddress];
 
             deviceUnit.UpdateDataEntity(e.DataEntity);
+            // The device (and its gadgets) exists by now, so the display, its listeners and the
+            // #SUM_ words see every entity.
+            ServiceManager.DisplayService.UpdateDataEntity(e.DataEntity);
+            ServiceManager.ReservedWordService.UpdateSumOfEntity(e.DataEntity);
         }
 
         void CommunicationService_RuleReceived(object sender, RuleEntityEventArgs e)

@@ -1,0 +1,226 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Threading;
+using System.Windows.Forms;
+using NPOI.HSSF.UserModel;
+using NPOI.SS.UserModel;
+using TalbeNia.Service;
+using TalbeNia.Shared;
+using Xunit;
+
+namespace TalbeNia.Tests
+{
+    public class ServiceTests
+    {
+        private static Project StartServices()
+        {
+            SynchronizationContext.SetSynchronizationContext(null);
+            Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
+            if (ServiceManager.CommunicationService == null)
+            {
+                ServiceManager.Initialize();
+            }
+            Project project = ServiceManager.ConfigService.GetProjectByKey("DVM S");
+            ServiceManager.CurrentProject = project;
+            ServiceManager.CommunicationService.Close();
+            ServiceManager.DeviceUnitService.Initialize();
+            ServiceManager.ReservedWordService.Initialize();
+            ServiceManager.CommunicationService.Start(project);
+            return project;
+        }
+
+        private static byte[] Frame(byte sender, byte receiver, byte command, params byte[] data)
+        {
+            byte[] frame = new byte[PacketDefinition.PACKETLENGTH];
+            frame[0] = PacketDefinition.STARTMARK;
+            frame[1] = sender;
+            frame[2] = receiver;
+            frame[3] = command;
+            Array.Copy(data, 0, frame, 4, data.Length);
+            frame[12] = frame[1];
+            for (int i = 2; i <= 11; i++) frame[12] ^= frame[i];
+            frame[13] = PacketDefinition.ENDMARK;
+            return frame;
+        }
+
+        private static void Receive(params byte[][] frames)
+        {
+            foreach (byte[] frame in frames)
+            {
+                ServiceManager.CommunicationService.ReceiveBytes(frame, DateTime.Now);
+            }
+        }
+
+        /// <summary>
+        /// Runs the Windows Forms timers of this thread for the given time.
+        /// </summary>
+        private static void Pump(int milliseconds)
+        {
+            DateTime end = DateTime.Now.AddMilliseconds(milliseconds);
+            while (DateTime.Now < end)
+            {
+                Application.DoEvents();
+                Thread.Sleep(20);
+            }
+        }
+
+        [Fact]
+        public void ExcelRecordServiceWritesOneSheetPerDeviceThatNpoiReadsBack()
+        {
+            StartServices();
+            // Outdoor 0xC8: 10 HP; versions. Indoor 0x20: on, cooling, 24 degrees.
+            Receive(Frame(0xC8, 0x20, 0x20, 10, 3, 1, 0),
+                    Frame(0xC8, 0x20, 0x21, 13, 2, 6, 12, 11, 30),
+                    Frame(0x20, 0xC8, 0x40, 1, 0x02, 24, 4));
+            string folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+            Directory.CreateDirectory(folder);
+
+            ExcelRecordService excel = ServiceManager.ExcelRecordService;
+            excel.Start(new BackupInfo { BackupDirectory = folder, ModelName = "DVM S" });
+            excel.Interval = 1;
+            Pump(2600);
+            excel.Stop();
+
+            string[] files = Directory.GetFiles(folder, "*-DVM S-Trend.xls", SearchOption.AllDirectories);
+            Assert.Single(files);
+            Assert.Equal(DateTime.Now.ToString("yyyy-MM-dd"), Path.GetFileName(Path.GetDirectoryName(files[0])));
+            HSSFWorkbook book;
+            using (FileStream stream = File.OpenRead(files[0]))
+            {
+                book = new HSSFWorkbook(stream);
+            }
+            Assert.Equal(2, book.NumberOfSheets);
+            Assert.Equal("OutdoorUnit 1", book.GetSheetAt(0).SheetName);
+            Assert.Equal("IndoorUnit 0", book.GetSheetAt(1).SheetName);
+
+            ISheet sheet = book.GetSheetAt(0);
+            List<GadgetEntity> entities = ServiceManager.DeviceUnitService.GetDeviceUnit(0xC8).GadgetEntities;
+            Assert.Equal("Time", sheet.GetRow(0).GetCell(0).StringCellValue);
+            Assert.Equal(entities.Count + 1, sheet.GetRow(0).LastCellNum);
+            Assert.True(sheet.LastRowNum >= 2);
+            int capacity = entities.FindIndex(e => e.ProtocolID.ProtocolID == "807") + 1;
+            int version = entities.FindIndex(e => e.ProtocolID.ProtocolID == "Outdoor_MicomVersion") + 1;
+            Assert.Equal(entities[capacity - 1].Name, sheet.GetRow(0).GetCell(capacity).StringCellValue);
+            for (int row = 1; row <= sheet.LastRowNum; row++)
+            {
+                Assert.True(DateUtil.IsCellDateFormatted(sheet.GetRow(row).GetCell(0)));
+                Assert.Equal(DateTime.Today, sheet.GetRow(row).GetCell(0).DateCellValue.Value.Date);
+                Assert.Equal(10, sheet.GetRow(row).GetCell(capacity).NumericCellValue);
+                Assert.Equal("13-02-06", sheet.GetRow(row).GetCell(version).StringCellValue);
+            }
+            Directory.Delete(folder, true);
+        }
+
+        [Fact]
+        public void ReceivedEntitiesReachTheDisplayTheReportAndTheSumOfTheirId()
+        {
+            StartServices();
+            List<DataEntity> displayed = new List<DataEntity>();
+            EventHandler<DataEntityEventArgs> onDisplay = (sender, e) => displayed.Add(e.DataEntity);
+            ServiceManager.DisplayService.DataEntityUpdated += onDisplay;
+            try
+            {
+                // Indoor 0x20: 3.6 kW; indoor 0x21: 5.0 kW.
+                Receive(Frame(0x20, 0xC8, 0x41, 51, 36, 36), Frame(0x21, 0xC8, 0x41, 51, 50, 50));
+            }
+            finally
+            {
+                ServiceManager.DisplayService.DataEntityUpdated -= onDisplay;
+            }
+
+            Assert.Contains(displayed, d => d.ID == "406" && d.SenderAddress == 0x21);
+            Assert.Equal(8.6, (double)displayed.FindLast(d => d.ID == "#SUM_406").Data, 6);
+            Assert.Equal(8.6, double.Parse(ServiceManager.ReportDataService.GetOptionData("#SUM_406")), 6);
+            Assert.Equal("5", ServiceManager.DisplayService.GetGadgetEntity(new DisplayKEY(0x21, "406")).Value.ToString());
+        }
+
+        [Fact]
+        public void GadgetEntityShowsATemperatureConvertedToTheUsersUnit()
+        {
+            DataEntity celsius = new DataEntity { ID = "CK0003", Data = 25, Unit = MeasureType.Celsius };
+            DataEntity halfDegree = new DataEntity { ID = "CK0003", Data = 25.5, Unit = MeasureType.Celsius };
+            DataEntity power = new DataEntity { ID = "406", Data = 3.6, Unit = MeasureType.kW };
+
+            GadgetEntity fahrenheit = new GadgetEntity(new DisplayKEY(0x20, "CK0003"), new Metric { Temperature = MeasureType.Fahrenheit }, true);
+            fahrenheit.HoldingDataEntity = celsius;
+            Assert.Equal("77℉", fahrenheit.ToString());
+            Assert.Equal(77.0, fahrenheit.Value);
+            fahrenheit.HoldingDataEntity = halfDegree;
+            Assert.Equal("77.9 ℉", fahrenheit.ToString());
+            fahrenheit.HoldingDataEntity = power;
+            Assert.Equal("3.6 kW", fahrenheit.ToString());
+
+            GadgetEntity metric = new GadgetEntity(new DisplayKEY(0x20, "CK0003"), new Metric(), true);
+            metric.HoldingDataEntity = celsius;
+            Assert.Equal("25℃", metric.ToString());
+        }
+
+        [Fact]
+        public void EachErrorHistoryDownloadKeepsIndoorReadingsInStepWithTheTableRows()
+        {
+            StartServices();
+            CommunicationService communication = ServiceManager.CommunicationService;
+            DeviceErrorHistoryService history = ServiceManager.DeviceErrorHistoryService;
+            string folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+            communication.Status = CommunicationStatus.Connected;
+            // The EEPROM csv and txt go to the folder; model "None" writes no record layout.
+            history.BaseInfo = new BackupInfo { BackupDirectory = folder, ModelName = "None", ModelKey = "None", Version = "1.0" };
+            try
+            {
+                foreach (int records in new[] { 2, 1 })
+                {
+                    history.RequestErrorHistory();
+                    Receive(Frame(0xC8, 0xD0, 0x60, 1), Frame(0xC8, 0xD0, 0x11));
+                    for (int i = 0; i < records; i++)
+                    {
+                        // Record i: error E557 from unit 0x20.
+                        Receive(Frame(0xC8, 0xD0, 0x62, (byte)i, 0x2D, 0x02, 0x20));
+                    }
+                    Receive(Frame(0xC8, 0xD0, 0x60, 0));
+
+                    Assert.Equal(records, history.ErrorDataTable[0].Rows.Count);
+                    Assert.Equal(records, history.IndoorHistories.Count);
+                    Assert.Equal("557", history.ErrorDataTable[0].Rows[0]["Error Code"]);
+                }
+            }
+            finally
+            {
+                communication.Close();
+                Directory.Delete(folder, true);
+            }
+        }
+
+        [Fact]
+        public void ASecondRequestReplacesThePendingTimeoutSoItIsReportedOnce()
+        {
+            StartServices();
+            CommunicationService communication = ServiceManager.CommunicationService;
+            DeviceErrorHistoryService history = ServiceManager.DeviceErrorHistoryService;
+            List<DeviceErrorHistoryServiceState> states = new List<DeviceErrorHistoryServiceState>();
+            List<Exception> errors = new List<Exception>();
+            EventHandler<DeviceErrorHistoryStateEventArgs> onState = (sender, e) => states.Add(e.State);
+            ThreadExceptionEventHandler onError = (sender, e) => errors.Add(e.Exception);
+            history.StateChanged += onState;
+            Application.ThreadException += onError;
+            communication.Status = CommunicationStatus.Connected;
+            try
+            {
+                // No unit answers: each request waits 2 s for the start of the download.
+                history.RequestErrorHistory();
+                Pump(500);
+                history.RequestRefrigerantResult();
+                Pump(4700);
+            }
+            finally
+            {
+                history.StateChanged -= onState;
+                Application.ThreadException -= onError;
+                communication.Close();
+            }
+
+            Assert.Empty(errors);
+            Assert.Equal(DeviceErrorHistoryServiceState.RequestTimeout, Assert.Single(states));
+        }
+    }
+}
