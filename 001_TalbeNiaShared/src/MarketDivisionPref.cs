@@ -27,6 +27,14 @@ namespace TalbeNia.Shared
         private List<Region> _regions = new List<Region>();
 
         /// <summary>
+        /// 파일의 권역 목록입니다 (옵션 화면).
+        /// </summary>
+        public List<Region> Regions
+        {
+            get { return _regions; }
+        }
+
+        /// <summary>
         /// MarketDivisionInfo.xml 을 읽습니다.
         /// &lt;MarketDivisionInfo&gt;&lt;Region Key="…"&gt;&lt;Name&gt;…&lt;/Name&gt;&lt;/Region&gt;…&lt;/MarketDivisionInfo&gt;
         /// </summary>

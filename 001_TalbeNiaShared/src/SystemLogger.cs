@@ -106,7 +106,9 @@ namespace TalbeNia.Shared
             _logWriter.Close();
 
             _isLogging = false;
-            FreeConsole();  // 프로그램 종료시 콘솔창 CLOSE
+            // kernel32 is there only on Windows.
+            if (Environment.OSVersion.Platform == PlatformID.Win32NT)
+                FreeConsole();  // 프로그램 종료시 콘솔창 CLOSE
         }
         #endregion Constructor
 

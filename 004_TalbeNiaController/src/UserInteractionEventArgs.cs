@@ -12,7 +12,7 @@ namespace TalbeNia.Controller
         /// <summary>
         /// Parameter's type depends on State; callers must cast it to match.
         /// </summary>
-        public UserInteractionEventArgs(UserInterationState state, object parameter)
+        public UserInteractionEventArgs(UserInterationState state, object parameter = null)
         {
             State = state;
             Parameter = parameter;

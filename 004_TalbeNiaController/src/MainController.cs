@@ -1,0 +1,188 @@
+using System;
+using System.ComponentModel;
+using System.Diagnostics;
+using System.IO;
+using System.Threading;
+using System.Windows.Forms;
+
+using TalbeNia.Shared;
+using TalbeNia.Service;
+using TalbeNia.View;
+
+namespace TalbeNia.Controller
+{
+    /// <summary>
+    /// Starts the services, joins the ribbon's requests to them and shows the display frames of
+    /// the open project in the main window.
+    /// </summary>
+    public partial class MainController
+    {
+        private MainFrame _mainFrame;
+        private RibbonController _ribbonController;
+
+        /// <summary>
+        /// Entities arrive on the serial and replay threads; the display is changed only through
+        /// this context, on the thread that made the main window.
+        /// </summary>
+        private SynchronizationContext _uiContext;
+        private int _uiThreadId;
+
+        public MainController(MainFrame mainFrame)
+        {
+            _mainFrame = mainFrame;
+            _uiContext = SynchronizationContext.Current;
+            _uiThreadId = Thread.CurrentThread.ManagedThreadId;
+
+            ServiceManager.Initialize();
+            ServiceManager.DisplayService.ServiceStarted += (sender, e) => RunOnUiThread(ShowFrames);
+            ServiceManager.DisplayService.StartFailed += (sender, e) => RunOnUiThread(RemoveFrames);
+
+            _ribbonController = new RibbonController(_mainFrame._uiRibbonManager, _mainFrame);
+            _ribbonController.UIStateChanged += RibbonController_UIStateChanged;
+            _mainFrame.FormClosed += (sender, e) =>
+            {
+                ServiceManager.CloseService();
+                SystemLogger.Stop();
+            };
+
+            // Through the ribbon, so that the project menu shows the project as checked.
+            _ribbonController.SelectedProject = ServiceManager.ConfigService.GetProjectFromRecentlySaved();
+        }
+
+        /// <summary>
+        /// Starts with the recording played, as if it had been chosen in the menu.
+        /// </summary>
+        public MainController(MainFrame mainFrame, string recordingPath)
+            : this(mainFrame)
+        {
+            RibbonController_UIStateChanged(this, new UserInteractionEventArgs(UserInterationState.ReplayRequesting, recordingPath));
+        }
+
+        private void RunOnUiThread(MethodInvoker action)
+        {
+            if (Thread.CurrentThread.ManagedThreadId == _uiThreadId)
+            {
+                action();
+            }
+            else
+            {
+                _uiContext.Post(state => action(), null);
+            }
+        }
+
+        private void RibbonController_UIStateChanged(object sender, UserInteractionEventArgs e)
+        {
+            switch (e.State)
+            {
+                case UserInterationState.CloseApplication:
+                    // The services close when the window has closed.
+                    _mainFrame.Close();
+                    break;
+                case UserInterationState.OptionShowRequesting:
+                    ShowOptions();
+                    break;
+                case UserInterationState.AboutShowRequesting:
+                    string programName = LocalText.GetInstance().GetAppText("Idiom_ProgramName");
+                    MessageBox.Show(_mainFrame,
+                        programName + Environment.NewLine + LocalText.GetInstance().GetAppText("Idiom_Version") + " " + ServiceManager.ConfigService.Version,
+                        programName, MessageBoxButtons.OK, MessageBoxIcon.Information);
+                    break;
+                case UserInterationState.BackupDirRequesting:
+                    OpenWithSystemViewer(ServiceManager.ConfigService.GetRecordFolderPath());
+                    break;
+                case UserInterationState.HelpOpenRequesting:
+                    OpenHelpFile(FilePathName.manualHelpFileEN, FilePathName.manualHelpFileKO);
+                    break;
+                case UserInterationState.RangeHelpOpenRequesting:
+                    OpenHelpFile(FilePathName.validValueHelpFileEN, FilePathName.validValueHelpFileKO);
+                    break;
+                case UserInterationState.ErrorCodeRequesting:
+                    OpenHelpFile(FilePathName.errorCodeHelpFileEN, FilePathName.errorCodeHelpFileKO);
+                    break;
+                case UserInterationState.ResetView:
+                    ShowFrames();
+                    break;
+
+                // Connect, record and replay.
+                case UserInterationState.ReplayRequesting:
+                case UserInterationState.ReplayStarted:
+                case UserInterationState.SerialConnectRequesting:
+                case UserInterationState.SerialDisconnectRequesting:
+                case UserInterationState.SerialDisconnected:
+                case UserInterationState.SerialPortChangRequest:
+                case UserInterationState.RecordStartRequesting:
+                case UserInterationState.RecordStopRequesting:
+                case UserInterationState.RawDataViewerOpenRequesting:
+                case UserInterationState.TrackingViewerOpenRequesting:
+                    break;
+                // Service tools: remote control, report, EEPROM history and indoor options.
+                case UserInterationState.RemoteControllerRequesting:
+                case UserInterationState.ReportWizardRequesting:
+                case UserInterationState.AbnormalDataBackupRequesting:
+                case UserInterationState.EEPROMWriterOpenRequesting:
+                case UserInterationState.IndoorOptionWriterOpenRequesting:
+                case UserInterationState.RefrigerantOpenRequesting:
+                case UserInterationState.AutoStartUpOpenRequesting:
+                case UserInterationState.DVM_S_HistoryRequesting:
+                    break;
+            }
+        }
+
+        /// <summary>
+        /// Saves the settings on OK. New units are shown at once: the live values take them on
+        /// their next update, and while no link is open the frames are built again, so that the
+        /// column titles show them too.
+        /// </summary>
+        private void ShowOptions()
+        {
+            string oldMetric = ServiceManager.ConfigService.CurrentMetric.Serialize();
+            OptionDialog dialog = new OptionDialog();
+            if (dialog.ShowDialog(_mainFrame) != DialogResult.OK) return;
+
+            if (ServiceManager.ConfigService.CurrentMetric.Serialize() != oldMetric &&
+                ServiceManager.CurrentProject != null &&
+                ServiceManager.CommunicationService.Status == CommunicationStatus.Disconnected)
+            {
+                ServiceManager.DisplayService.Start(ServiceManager.CurrentProject.DisplayRulePath);
+            }
+        }
+
+        /// <summary>
+        /// The Korean file for a Korean user interface, the English one otherwise.
+        /// </summary>
+        private void OpenHelpFile(string englishFile, string koreanFile)
+        {
+            string fileName = Thread.CurrentThread.CurrentUICulture.TwoLetterISOLanguageName == "ko" ? koreanFile : englishFile;
+            OpenWithSystemViewer(Application.StartupPath + FilePathName.helpDocDirectory + "\\" + fileName);
+        }
+
+        /// <summary>
+        /// Opens a file or folder with the program the system has for it.
+        /// </summary>
+        private void OpenWithSystemViewer(string path)
+        {
+            // The path goes to another program, which does not map '\' as this process may.
+            path = path.Replace('\\', Path.DirectorySeparatorChar);
+            if (!File.Exists(path) && !Directory.Exists(path))
+            {
+                MessageBox.Show(_mainFrame, string.Format(Localizer.GetInstance()["General_FileNotExist"], path),
+                    LocalText.GetInstance().GetAppText("Idiom_ProgramName"), MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                return;
+            }
+            try
+            {
+                // Mono opens only programs itself; the desktop's opener is xdg-open.
+                if (Environment.OSVersion.Platform == PlatformID.Unix)
+                    Process.Start("xdg-open", "\"" + path + "\"");
+                else
+                    Process.Start(path);
+            }
+            catch (Win32Exception ex)
+            {
+                // No program is registered for the file.
+                MessageBox.Show(_mainFrame, ex.Message + Environment.NewLine + path,
+                    LocalText.GetInstance().GetAppText("Idiom_ProgramName"), MessageBoxButtons.OK, MessageBoxIcon.Warning);
+            }
+        }
+    }
+}
