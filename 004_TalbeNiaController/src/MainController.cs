@@ -116,13 +116,17 @@ namespace TalbeNia.Controller
                 case UserInterationState.TrackingViewerOpenRequesting:
                     break;
                 // Service tools: remote control, report, EEPROM history and indoor options.
-                case UserInterationState.RemoteControllerRequesting:
                 case UserInterationState.ReportWizardRequesting:
+                    ShowReportWizard();
+                    break;
+                case UserInterationState.AutoStartUpOpenRequesting:
+                    ShowAutoStartUpResult();
+                    break;
+                case UserInterationState.RemoteControllerRequesting:
                 case UserInterationState.AbnormalDataBackupRequesting:
                 case UserInterationState.EEPROMWriterOpenRequesting:
                 case UserInterationState.IndoorOptionWriterOpenRequesting:
                 case UserInterationState.RefrigerantOpenRequesting:
-                case UserInterationState.AutoStartUpOpenRequesting:
                 case UserInterationState.DVM_S_HistoryRequesting:
                     break;
             }

@@ -113,9 +113,8 @@ namespace TalbeNia.View
 
 		void SiteInfoTable_RowChanging(object sender, DataRowChangeEventArgs e)
 		{
-            // Passes column 0 and its value. ValidateDataRowCell acts only when the column it
-            // receives is named "Value".
-            ValidateDataRowCell(e.Row, e.Row.Table.Columns[0], e.Row[0]);
+            // Value is the only column ValidateDataRowCell checks, so it is the one passed.
+            ValidateDataRowCell(e.Row, e.Row.Table.Columns["Value"], e.Row["Value"]);
 		}
 
 		void SiteInfoTable_ColumnChanging(object sender, DataColumnChangeEventArgs e)

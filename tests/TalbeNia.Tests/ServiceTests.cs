@@ -16,7 +16,7 @@ namespace TalbeNia.Tests
         private static Project StartServices()
         {
             SynchronizationContext.SetSynchronizationContext(null);
-            Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
+            ProgramFolder.Enter();
             if (ServiceManager.CommunicationService == null)
             {
                 ServiceManager.Initialize();
@@ -175,7 +175,7 @@ namespace TalbeNia.Tests
                     for (int i = 0; i < records; i++)
                     {
                         // Record i: error E557 from unit 0x20.
-                        Receive(Frame(0xC8, 0xD0, 0x62, (byte)i, 0x2D, 0x02, 0x20));
+                        Receive(HistoryTests.RecordFrames(557, 0x20, HistoryTests.DvmSValueCount));
                     }
                     Receive(Frame(0xC8, 0xD0, 0x60, 0));
 

@@ -879,7 +879,7 @@ namespace TalbeNia.Shared.Localize {
         }
         
         /// <summary>
-        ///   Looks up a localized string similar to Date File Created.
+        ///   Looks up a localized string similar to Date File Created (yyyymmdd).
         /// </summary>
         internal static string Report_SiteInfo_Date {
             get {

@@ -194,15 +194,15 @@ namespace TalbeNia.View
 			Regex r = new Regex(invalidStr, RegexOptions.Singleline | RegexOptions.CultureInvariant | RegexOptions.Compiled );
 
 			// The row is found by its localized key with quotes doubled for the filter. Only the
-			// first match is used, and a missing row throws.
-			var strSiteName = (TalbeNia.Service.ServiceManager.ReportDataService.ReportDataSet.SiteInfoTable.Select("ItemStringKey = '" + TalbeNia.Shared.Localizer.GetInstance()["Report_SiteInfo_SiteName"].Replace("'", "''") + "'"))[0]["Value"] as string;
+			// first match is used, and a missing row throws; an empty value gives an empty part.
+			var strSiteName = (TalbeNia.Service.ServiceManager.ReportDataService.ReportDataSet.SiteInfoTable.Select("ItemStringKey = '" + TalbeNia.Shared.Localizer.GetInstance()["Report_SiteInfo_SiteName"].Replace("'", "''") + "'"))[0]["Value"] as string ?? "";
 			strSiteName = r.Replace(strSiteName," ");
 			if ( 40 < strSiteName.Length )
 			{
 				strSiteName = strSiteName.Substring(0,40);
 			}
 
-			var strOutdoorUnitLocation = (TalbeNia.Service.ServiceManager.ReportDataService.ReportDataSet.SiteInfoTable.Select("ItemStringKey = '" + TalbeNia.Shared.Localizer.GetInstance()["Report_SiteInfo_OutdoorUnitLocation"].Replace("'", "''") + "'"))[0]["Value"] as string;
+			var strOutdoorUnitLocation = (TalbeNia.Service.ServiceManager.ReportDataService.ReportDataSet.SiteInfoTable.Select("ItemStringKey = '" + TalbeNia.Shared.Localizer.GetInstance()["Report_SiteInfo_OutdoorUnitLocation"].Replace("'", "''") + "'"))[0]["Value"] as string ?? "";
 			strOutdoorUnitLocation = r.Replace(strOutdoorUnitLocation," ");
 			if ( 40 < strOutdoorUnitLocation.Length )
 			{
