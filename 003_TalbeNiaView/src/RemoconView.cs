@@ -36,6 +36,12 @@ namespace TalbeNia.View
             this._setIndivisual = false;
 
             this.SetUnSelectAllButton();
+
+            // The panel follows the first selected unit's data, so a command's effect shows.
+            TalbeNia.Service.ServiceManager.CommunicationService.EntityReceived += (sender, e) =>
+            {
+                if (this._seletectDevice.Count > 0 && e.DataEntity.SenderAddress == int.Parse((string)this._seletectDevice[0])) this.UpdatePanelStatus();
+            };
         }
 
         /// <summary>
@@ -507,15 +513,15 @@ namespace TalbeNia.View
             }
             else if (sender == this._uiWaterTempUp)
             {
-                // The hot water temperature is kept within 30 to 50 by stepping only inside that
-                // range. At a limit, the unchanged value is still sent again. For example,
-                // pressing Up at 50 sends 50.
-                if (this.WaterSetTemp < 50) this.WaterSetTemp += 1;
+                // The hot water temperature is kept within 30 to 50, also when it starts outside
+                // (0 when the unit reports none). At a limit, the unchanged value is still sent
+                // again. For example, pressing Up at 50 sends 50.
+                this.WaterSetTemp = Math.Min(Math.Max(this.WaterSetTemp + 1, 30), 50);
                 this._remoconController.ExecuteRemocon(this._seletectDevice, Action.WaterTemp, this.WaterSetTemp.ToString(), this._setIndivisual);
             }
             else if (sender == this._uiWaterTempDown)
             {
-                if (this.WaterSetTemp > 30) this.WaterSetTemp -= 1;
+                this.WaterSetTemp = Math.Max(Math.Min(this.WaterSetTemp - 1, 50), 30);
                 this._remoconController.ExecuteRemocon(this._seletectDevice, Action.WaterTemp, this.WaterSetTemp.ToString(), this._setIndivisual);
             }
 

@@ -105,15 +105,32 @@ namespace TalbeNia.Controller
 
                 // Connect, record and replay.
                 case UserInterationState.ReplayRequesting:
-                case UserInterationState.ReplayStarted:
+                    StartReplay((string)e.Parameter);
+                    break;
                 case UserInterationState.SerialConnectRequesting:
+                    Connect();
+                    break;
                 case UserInterationState.SerialDisconnectRequesting:
-                case UserInterationState.SerialDisconnected:
+                    Disconnect();
+                    break;
                 case UserInterationState.SerialPortChangRequest:
+                    ServiceManager.ConfigService.SelectedPort = (int)e.Parameter;
+                    break;
                 case UserInterationState.RecordStartRequesting:
+                    StartRecord();
+                    break;
                 case UserInterationState.RecordStopRequesting:
+                    StopRecord();
+                    break;
                 case UserInterationState.RawDataViewerOpenRequesting:
+                    ShowRawDataViewer();
+                    break;
                 case UserInterationState.TrackingViewerOpenRequesting:
+                    ShowTrackingView();
+                    break;
+                // The ribbon raises neither.
+                case UserInterationState.ReplayStarted:
+                case UserInterationState.SerialDisconnected:
                     break;
                 // Service tools: remote control, report, EEPROM history and indoor options.
                 case UserInterationState.ReportWizardRequesting:
@@ -123,6 +140,8 @@ namespace TalbeNia.Controller
                     ShowAutoStartUpResult();
                     break;
                 case UserInterationState.RemoteControllerRequesting:
+                    ShowRemoteController();
+                    break;
                 case UserInterationState.AbnormalDataBackupRequesting:
                 case UserInterationState.EEPROMWriterOpenRequesting:
                 case UserInterationState.IndoorOptionWriterOpenRequesting:
