@@ -44,6 +44,7 @@ namespace TalbeNia.Controller
                 ServiceManager.CloseService();
                 SystemLogger.Stop();
             };
+            InitializeTrend();
 
             // Through the ribbon, so that the project menu shows the project as checked.
             _ribbonController.SelectedProject = ServiceManager.ConfigService.GetProjectFromRecentlySaved();
@@ -145,6 +146,8 @@ namespace TalbeNia.Controller
                 case UserInterationState.AbnormalDataBackupRequesting:
                 case UserInterationState.EEPROMWriterOpenRequesting:
                 case UserInterationState.IndoorOptionWriterOpenRequesting:
+                    ShowIndoorOptionWriter();
+                    break;
                 case UserInterationState.RefrigerantOpenRequesting:
                 case UserInterationState.DVM_S_HistoryRequesting:
                     break;
