@@ -143,11 +143,11 @@ namespace TalbeNia.Controller
                 case UserInterationState.RemoteControllerRequesting:
                     ShowRemoteController();
                     break;
-                case UserInterationState.AbnormalDataBackupRequesting:
-                case UserInterationState.EEPROMWriterOpenRequesting:
                 case UserInterationState.IndoorOptionWriterOpenRequesting:
                     ShowIndoorOptionWriter();
                     break;
+                case UserInterationState.AbnormalDataBackupRequesting:
+                case UserInterationState.EEPROMWriterOpenRequesting:
                 case UserInterationState.RefrigerantOpenRequesting:
                 case UserInterationState.DVM_S_HistoryRequesting:
                     break;
