@@ -459,6 +459,8 @@ namespace TalbeNia.Service
                 {
                     // 읽기
                     string[] names = ruRootRegistry.GetValueNames();
+                    // Recently01 (the newest) first; Mono's registry gives the names in no set order.
+                    Array.Sort(names, StringComparer.Ordinal);
                     foreach (String ruProfileidx in names)
                     {
                         // Values are read again through ConfigurationRegistry by name instead of

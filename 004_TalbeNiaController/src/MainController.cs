@@ -41,6 +41,8 @@ namespace TalbeNia.Controller
             _ribbonController.UIStateChanged += RibbonController_UIStateChanged;
             _mainFrame.FormClosed += (sender, e) =>
             {
+                // Ends a recording first, so that its trend workbook is written.
+                ServiceManager.EndProject();
                 ServiceManager.CloseService();
                 SystemLogger.Stop();
             };

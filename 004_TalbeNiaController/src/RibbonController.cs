@@ -749,7 +749,7 @@ namespace TalbeNia.Controller
                     break;
                 case "Connect":
                 case "MenuHome_SerialPort_Connect":
-                    if (Service.ServiceManager.CommunicationService.Status == CommunicationStatus.Disconnected)
+                    if (Service.ServiceManager.CommunicationService.Status != CommunicationStatus.Disconnected)
                     {
                         UIStateChanged(this, new UserInteractionEventArgs(UserInterationState.SerialDisconnectRequesting));
                     }

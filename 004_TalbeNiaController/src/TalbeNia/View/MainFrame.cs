@@ -151,8 +151,11 @@ namespace TalbeNia.View
             PlaceTools(trend.Groups.Add("Zoom").Tools, "AutoZoom", "ZoomTop", "ZoomBottom", "ApplyBoundary");
             PlaceTools(trend.Groups.Add("Time").Tools, "AccumulateTime", "Period");
 
-            // Replay: shown while a recording plays.
-            AddTab("Replay", "Replay").Groups.Add("Replay");
+            // Replay: shown while a recording plays. Each tool's Tag is the action it asks for.
+            AddTool(new ButtonTool("ReplayPlay"), "Play", 0).Tag = ReplayActionType.PlayButtonClick;
+            AddTool(new ButtonTool("ReplayPause"), "Pause", 0).Tag = ReplayActionType.PauseButtonClick;
+            AddTool(new ButtonTool("ReplayStop"), "Stop", 0).Tag = ReplayActionType.StopButtonClick;
+            PlaceTools(AddTab("Replay", "Replay").Groups.Add("Replay").Tools, "ReplayPlay", "ReplayPause", "ReplayStop");
 
             // Help
             AddTool(new ButtonTool("Manual"), "Manual", 0);
