@@ -59,6 +59,14 @@ namespace TalbeNia.Shared
         }
 
         /// <summary>
+        /// The folder Initialize made for the two files.
+        /// </summary>
+        public string SavePath
+        {
+            get { return _savePath; }
+        }
+
+        /// <summary>
         /// Opens the table file and writes only the label rows for the model type. The
         /// Model/Version/Save Time block is not written here. The existing file is deleted first
         /// because CreateExcelFile(string) opens in append mode, and old rows would otherwise stay
@@ -394,24 +402,24 @@ namespace TalbeNia.Shared
             _excelWriter.Write("\"\",\"\",\"\",\"\",\"\",");
 
             _excelWriter.Write("[Unit1]");
-            // Each unit label is followed by 48 empty cells, so a unit block in this row is 49
-            // cells wide.
-            for (int i = 1; i < 49; i++)
+            // Each unit label is followed by 40 empty cells, so a unit block in this row is 41
+            // cells wide, one unit's column count.
+            for (int i = 1; i < 41; i++)
             {
                 _excelWriter.Write(",\"\"");
             }
             _excelWriter.Write(",[Unit2]");
-            for (int i = 1; i < 49; i++)
+            for (int i = 1; i < 41; i++)
             {
                 _excelWriter.Write(",\"\"");
             }
             _excelWriter.Write(",[Unit3]");
-            for (int i = 1; i < 49; i++)
+            for (int i = 1; i < 41; i++)
             {
                 _excelWriter.Write(",\"\"");
             }
             _excelWriter.Write(",[Unit4]");
-            for (int i = 1; i < 49; i++)
+            for (int i = 1; i < 41; i++)
             {
                 _excelWriter.Write(",\"\"");
             }
@@ -548,25 +556,25 @@ namespace TalbeNia.Shared
             {
                 _excelWriter.Write("\t" + "\t" + "\t" + "\t" + "\t");
                 _excelWriter.Write("[Unit1]");
-                for (int i = 1; i < 47; i++)
+                for (int i = 1; i < 41; i++)
                 {
                     _excelWriter.Write("\t");
                 }
 
                 _excelWriter.Write("[Unit2]");
-                for (int i = 1; i < 47; i++)
+                for (int i = 1; i < 41; i++)
                 {
                     _excelWriter.Write("\t");
                 }
 
                 _excelWriter.Write("[Unit3]");
-                for (int i = 1; i < 47; i++)
+                for (int i = 1; i < 41; i++)
                 {
                     _excelWriter.Write("\t");
                 }
 
                 _excelWriter.Write("[Unit4]");
-                for (int i = 1; i < 47; i++)
+                for (int i = 1; i < 41; i++)
                 {
                     _excelWriter.Write("\t");
                 }
@@ -1234,8 +1242,8 @@ namespace TalbeNia.Shared
             _excelWriter.Write(EEPROMData["Balance3 Valve"] + "\t");
             _excelWriter.Write(EEPROMData["EVI Valve"] + "\t");
             _excelWriter.Write(EEPROMData["Inrush Relay"] + "\t");
-            _excelWriter.Write(EEPROMData["Water Valve"] + "\t");
             _excelWriter.Write(EEPROMData["GasCharge Valve"] + "\t");
+            _excelWriter.Write(EEPROMData["Water Valve"] + "\t");
             _excelWriter.Write(EEPROMData["Pumpout Valve"] + "\t");
             _excelWriter.Write("\r");
             _excelWriter.Flush();
@@ -1409,7 +1417,7 @@ namespace TalbeNia.Shared
                     _modelType = OutdoorModelType.Dvmp4_Up;
                     break;
                 case "DVM+4":
-                    _modelType = OutdoorModelType.Dvmp4_Up;
+                    _modelType = OutdoorModelType.Dvmp4;
                     break;
                 case "DVM":
                     _modelType = OutdoorModelType.Dvm;

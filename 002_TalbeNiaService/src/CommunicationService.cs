@@ -38,6 +38,7 @@ namespace TalbeNia.Service
         private const byte CommandEepromStart0x11 = 0x11;
         private const byte CommandEepromStart0x31 = 0x31;
         private const byte CommandEepromStart0xF6 = 0xF6;
+        private const int EepromRecordHeaderLength = 12;
 
         private SerialPort _serialPort;
         private Thread _readThread;
@@ -49,6 +50,9 @@ namespace TalbeNia.Service
         private List<CategoryRule> _categories = new List<CategoryRule>();
         private List<string> _announcedCategories = new List<string>();
         private List<byte> _historyData = new List<byte>();
+        private List<string> _eepromRecordKeys = new List<string>();
+        private List<byte> _eepromRecord = new List<byte>();
+        private Queue<KeyValuePair<byte[], DateTime>> _received = new Queue<KeyValuePair<byte[], DateTime>>();
         private StreamWriter _backupWriter;
         private DateTime _backupStartTime;
 
@@ -56,6 +60,10 @@ namespace TalbeNia.Service
         public event EventHandler<DataEntityEventArgs> EntityReceived;
         public event EventHandler<RuleEntityEventArgs> RuleReceived;
         public event EventHandler<PacketReceivedEventArgs> PacketReceived;
+        /// <summary>
+        /// Each whole frame written to the serial line.
+        /// </summary>
+        public event EventHandler<PacketSentEventArgs> PacketSent;
 
         public event EventHandler<BoolEventArgs> ErrorHistoryBackupRun;
         public event EventHandler<SpecialPacketEventArg> EEPROMStartPacketFound;
@@ -72,12 +80,13 @@ namespace TalbeNia.Service
 
         /// <summary>
         /// Connected while the serial port is open, OnReplay or ReplayPaused while a recording is
-        /// played, Disconnected otherwise.
+        /// played, Disconnected otherwise; the indoor option writer sets IndoorOptionWriting while
+        /// it runs on the open port and then sets it back.
         /// </summary>
         public CommunicationStatus Status
         {
             get { return _status; }
-            internal set { _status = value; }
+            set { _status = value; }
         }
 
         public bool CanSendCommand
@@ -184,6 +193,10 @@ namespace TalbeNia.Service
             if (_serialPort != null && _serialPort.IsOpen)
             {
                 _serialPort.Write(frame, 0, frame.Length);
+                if (PacketSent != null)
+                {
+                    PacketSent(this, new PacketSentEventArgs(frame));
+                }
             }
         }
 
@@ -255,6 +268,7 @@ namespace TalbeNia.Service
         {
             _project = project;
             _categories = LoadProtocolRule(project.ProtocolRulePath);
+            _eepromRecordKeys = LoadEepromRecordKeys(project.ProtocolRulePath, project.Key);
             _announcedCategories.Clear();
             _receivePacketType = ReceivePacketType.GeneralPacket;
             _buffer.Clear();
@@ -538,14 +552,31 @@ namespace TalbeNia.Service
 
             if (command == CommandEepromRecord)
             {
-                // Only the error of the record is taken out here; the full EEPROM record layout is
-                // not decoded yet.
-                Dictionary<string, string> record = new Dictionary<string, string>();
-                record.Add("Error Code", (frame[DataStart + 1] + 256 * frame[DataStart + 2]).ToString());
-                record.Add("Error Unit", frame[DataStart + 3].ToString());
-                if (ErrorHistroyPacketParsed != null)
+                // A record runs over several frames, numbered from 0 in D0; one lost frame drops
+                // the record.
+                if (frame[DataStart] == 0)
                 {
-                    ErrorHistroyPacketParsed(this, new ParsedEEPROMPacketEventArgs(record));
+                    _eepromRecord.Clear();
+                }
+                if (frame[DataStart] * 7 != _eepromRecord.Count)
+                {
+                    return;
+                }
+                for (int i = DataStart + 1; i < DataStart + 8; i++)
+                {
+                    _eepromRecord.Add(frame[i]);
+                }
+
+                // A refrigerant result is the record's common part only.
+                List<string> keys = _receivePacketType == ReceivePacketType.RefrigerantResult ? new List<string>() : _eepromRecordKeys;
+                if (_eepromRecord.Count >= EepromRecordHeaderLength + 2 * keys.Count)
+                {
+                    Dictionary<string, string> record = ParseEepromRecord(_eepromRecord.ToArray(), keys);
+                    _eepromRecord.Clear();
+                    if (ErrorHistroyPacketParsed != null)
+                    {
+                        ErrorHistroyPacketParsed(this, new ParsedEEPROMPacketEventArgs(record));
+                    }
                 }
             }
             else if (EEPROMStartPacketFound != null)
@@ -561,6 +592,27 @@ namespace TalbeNia.Service
                 }
                 EEPROMStartPacketFound(this, new SpecialPacketEventArg(packetType));
             }
+        }
+
+        /// <summary>
+        /// The record's values by the keys the history tables and ErrorHistoryBackup use: the
+        /// common part, then one signed 16-bit value (low byte first) per key.
+        /// </summary>
+        private static Dictionary<string, string> ParseEepromRecord(byte[] data, List<string> keys)
+        {
+            Dictionary<string, string> record = new Dictionary<string, string>();
+            record.Add("시간", string.Format("{0:0000}-{1:00}-{2:00} {3:00}:{4:00}:{5:00}",
+                2000 + data[0], data[1], data[2], data[3], data[4], data[5]));
+            record.Add("Error Code", (data[6] + 256 * data[7]).ToString());
+            record.Add("Error Unit", data[8].ToString("X2"));
+            record.Add("냉난방", data[9].ToString());
+            record.Add("실내기 용량합", (data[10] + 256 * data[11]).ToString());
+            for (int i = 0; i < keys.Count; i++)
+            {
+                int at = EepromRecordHeaderLength + 2 * i;
+                record.Add(keys[i], ((short)(data[at] | data[at + 1] << 8)).ToString());
+            }
+            return record;
         }
 
         /// <summary>
@@ -606,7 +658,8 @@ namespace TalbeNia.Service
 
         /// <summary>
         /// Hands received bytes to the decoding on the opener's thread (directly when it has no
-        /// synchronization context).
+        /// synchronization context). Mono's Windows Forms context may run posts out of order, so
+        /// the bytes are queued and each post decodes all queued so far, oldest first.
         /// </summary>
         internal void Deliver(byte[] data, DateTime timeStamp)
         {
@@ -616,7 +669,28 @@ namespace TalbeNia.Service
             }
             else
             {
-                _context.Post(delegate { ReceiveBytes(data, timeStamp); }, null);
+                lock (_received)
+                {
+                    _received.Enqueue(new KeyValuePair<byte[], DateTime>(data, timeStamp));
+                }
+                _context.Post(delegate { ReceiveQueued(); }, null);
+            }
+        }
+
+        private void ReceiveQueued()
+        {
+            while (true)
+            {
+                KeyValuePair<byte[], DateTime> received;
+                lock (_received)
+                {
+                    if (_received.Count == 0)
+                    {
+                        return;
+                    }
+                    received = _received.Dequeue();
+                }
+                ReceiveBytes(received.Key, received.Value);
             }
         }
 
@@ -718,6 +792,40 @@ namespace TalbeNia.Service
                 categories.Add(category);
             }
             return categories;
+        }
+
+        /// <summary>
+        /// The keys of the values in an EEPROM history record of the model (none for a model the
+        /// rule has no EepromRecord for).
+        /// </summary>
+        private static List<string> LoadEepromRecordKeys(string path, string model)
+        {
+            List<string> keys = new List<string>();
+            XmlDocument document = new XmlDocument();
+            document.Load(path);
+
+            foreach (XmlElement recordElement in document.DocumentElement.SelectNodes("EepromRecord"))
+            {
+                if (recordElement.GetAttribute("Model") != model)
+                {
+                    continue;
+                }
+                foreach (XmlElement valuesElement in recordElement.SelectNodes("Values"))
+                {
+                    int first = int.Parse(valuesElement.GetAttribute("First"), CultureInfo.InvariantCulture);
+                    int last = int.Parse(valuesElement.GetAttribute("Last"), CultureInfo.InvariantCulture);
+                    string[] names = valuesElement.InnerText.Split(',');
+                    for (int n = first; n <= last; n++)
+                    {
+                        string prefix = valuesElement.GetAttribute("Prefix").Replace("{0}", n.ToString(CultureInfo.InvariantCulture));
+                        foreach (string name in names)
+                        {
+                            keys.Add(prefix + name.Trim());
+                        }
+                    }
+                }
+            }
+            return keys;
         }
 
         private static FieldRule LoadField(XmlElement element)

@@ -567,6 +567,14 @@ namespace TalbeNia.Service
             set { _baseInfo = value; }
         }
 
+        /// <summary>
+        /// The folder of the csv and txt files of the last backup made from BaseInfo.
+        /// </summary>
+        public string BackupFolder
+        {
+            get { return _errorHistoryFileBackup.SavePath; }
+        }
+
         public bool IsBackupRun
         {
             get { return _isBackupRun; }

@@ -149,9 +149,15 @@ namespace TalbeNia.Controller
                     ShowIndoorOptionWriter();
                     break;
                 case UserInterationState.AbnormalDataBackupRequesting:
+                    BackupErrorHistory();
+                    break;
                 case UserInterationState.EEPROMWriterOpenRequesting:
-                case UserInterationState.RefrigerantOpenRequesting:
+                    ShowEepromWriter();
+                    break;
                 case UserInterationState.DVM_S_HistoryRequesting:
+                    RequestDvmSHistory();
+                    break;
+                case UserInterationState.RefrigerantOpenRequesting:
                     break;
             }
         }

@@ -6,42 +6,12 @@ using System.Threading;
 using TalbeNia.Service;
 using TalbeNia.Shared;
 using Xunit;
+using static TalbeNia.Tests.Line;
 
 namespace TalbeNia.Tests
 {
     public class CommunicationTests
     {
-        private static Project StartServices()
-        {
-            // Events are then raised on the thread that feeds the bytes (or plays the recording).
-            SynchronizationContext.SetSynchronizationContext(null);
-            ProgramFolder.Enter();
-            if (ServiceManager.CommunicationService == null)
-            {
-                ServiceManager.Initialize();
-            }
-            Project project = ServiceManager.ConfigService.GetProjectByKey("DVM S");
-            ServiceManager.CurrentProject = project;
-            ServiceManager.CommunicationService.Close();
-            ServiceManager.DeviceUnitService.Initialize();
-            ServiceManager.CommunicationService.Start(project);
-            return project;
-        }
-
-        private static byte[] Frame(byte sender, byte receiver, byte command, params byte[] data)
-        {
-            byte[] frame = new byte[PacketDefinition.PACKETLENGTH];
-            frame[0] = PacketDefinition.STARTMARK;
-            frame[1] = sender;
-            frame[2] = receiver;
-            frame[3] = command;
-            Array.Copy(data, 0, frame, 4, data.Length);
-            frame[12] = frame[1];
-            for (int i = 2; i <= 11; i++) frame[12] ^= frame[i];
-            frame[13] = PacketDefinition.ENDMARK;
-            return frame;
-        }
-
         // Outdoor 0xC8: capacity 10 HP, "Auto Check", refrigerant check completed; versions.
         // Indoor 0x20: on, cooling, 24 degrees, fan mid; model FCU, capacity 3.6 kW.
         private static readonly byte[][] SampleFrames =

@@ -12,42 +12,12 @@ using TalbeNia.Service;
 using TalbeNia.Shared;
 using TalbeNia.View;
 using Xunit;
+using static TalbeNia.Tests.Line;
 
 namespace TalbeNia.Tests
 {
     public class ReportTests
     {
-        private static Project StartServices()
-        {
-            SynchronizationContext.SetSynchronizationContext(null);
-            ProgramFolder.Enter();
-            if (ServiceManager.CommunicationService == null)
-            {
-                ServiceManager.Initialize();
-            }
-            Project project = ServiceManager.ConfigService.GetProjectByKey("DVM S");
-            ServiceManager.CurrentProject = project;
-            ServiceManager.CommunicationService.Close();
-            ServiceManager.DeviceUnitService.Initialize();
-            ServiceManager.ReservedWordService.Initialize();
-            ServiceManager.CommunicationService.Start(project);
-            return project;
-        }
-
-        private static byte[] Frame(byte sender, byte receiver, byte command, params byte[] data)
-        {
-            byte[] frame = new byte[PacketDefinition.PACKETLENGTH];
-            frame[0] = PacketDefinition.STARTMARK;
-            frame[1] = sender;
-            frame[2] = receiver;
-            frame[3] = command;
-            Array.Copy(data, 0, frame, 4, data.Length);
-            frame[12] = frame[1];
-            for (int i = 2; i <= 11; i++) frame[12] ^= frame[i];
-            frame[13] = PacketDefinition.ENDMARK;
-            return frame;
-        }
-
         private static ReportDataSet.SiteInfoTableRow SiteRow(string itemText)
         {
             return ServiceManager.ReportDataService.ReportDataSet.SiteInfoTable.Cast<ReportDataSet.SiteInfoTableRow>()
