@@ -1,8 +1,9 @@
 // Stand-in for the outdoor and indoor air-conditioning units of the sample project (DVM S) on the
 // RS-485 line: one outdoor unit and several indoor units on a pseudo-terminal. Each unit sends
 // its data frames every period, with values that drift; the outdoor unit answers the tool's
-// requests (0x60, 0x64 to 0x67 of the protocol rule) from its stored history. The frames are
-// encoded by the protocol rule the program decodes with.
+// requests (0x60, 0x64 to 0x67 of the protocol rule) from its stored history, each unit an
+// EEPROM write (0x68) to the DB values it has, the indoor units the option code frames
+// (IndoorOption.cs). The frames are encoded by the protocol rule the program decodes with.
 //
 // Mono's SerialPort can't open a pseudo-terminal on this Linux as it is: the modem-line ioctl
 // it makes on opening fails (ENOTTY), and glibc refuses the even parity a pseudo-terminal can't
@@ -26,6 +27,8 @@ namespace TalbeNia.Units
         public byte Address;
         public CategoryRule Category;
         public Dictionary<string, object> Values = new Dictionary<string, object>();
+        /// <summary>EEPROM DB code to value.</summary>
+        public Dictionary<int, int> Db = new Dictionary<int, int>();
     }
 
     internal static class Program
@@ -37,13 +40,33 @@ namespace TalbeNia.Units
         private static Unit _outdoor;
         private static Random _random = new Random();
 
-        // The outdoor unit's stored history: unit address, error code, key operation code.
+        // The outdoor unit's stored history: unit address, error code, key operation code,
+        // cool/heat (1 cool, 2 heat); when each error came; the readings stored with the errors
+        // in the EEPROM records of the model (the other values of a record are 0).
         private static int[][] _errorHistory =
         {
-            new int[] { 0xC8, 554, 0x0D },
-            new int[] { 0x20, 201, 0x10 },
-            new int[] { 0x21, 121, 0x15 },
-            new int[] { 0xC8, 416, 0x01 },
+            new int[] { 0xC8, 554, 0x0D, 1 },
+            new int[] { 0x20, 201, 0x10, 1 },
+            new int[] { 0x21, 121, 0x15, 2 },
+            new int[] { 0xC8, 416, 0x01, 2 },
+        };
+        private static DateTime[] _errorTimes =
+        {
+            new DateTime(2024, 7, 2, 14, 5, 31),
+            new DateTime(2024, 7, 9, 10, 42, 7),
+            new DateTime(2024, 12, 3, 8, 15, 0),
+            new DateTime(2025, 1, 20, 19, 30, 45),
+        };
+        private const string Model = "DVM S";
+        private static List<string> _recordKeys;
+        private static Dictionary<string, int> _recordReadings = new Dictionary<string, int>
+        {
+            { "Unit1-운전모드", 1 }, { "Unit1-운전용량", 10 }, { "Unit1-마력", 10 }, { "Unit1-Comp수", 2 },
+            { "Unit1-실외팬", 8 }, { "Unit1-현재주파수1", 62 }, { "Unit1-고압", 28 }, { "Unit1-저압", 8 },
+            { "Unit1-토출1 온도", 78 }, { "Unit1-실외 온도", 31 }, { "Unit1-Main EEV", 1200 },
+            { "EPIn0RoomTemp", 25 }, { "EPIn0EvaInTemp", 9 }, { "EPIn0EvaOutTemp", 12 }, { "EPIn0EEV", 350 },
+            { "EPIn1RoomTemp", 27 }, { "EPIn1EvaInTemp", 10 }, { "EPIn1EvaOutTemp", 13 }, { "EPIn1EEV", 420 },
+            { "EPIn2RoomTemp", 24 }, { "EPIn2EvaInTemp", 8 }, { "EPIn2EvaOutTemp", 11 }, { "EPIn2EEV", 280 },
         };
         private static int _keyResetCount = 300;
 
@@ -85,6 +108,7 @@ namespace TalbeNia.Units
             }
 
             List<CategoryRule> rule = ProtocolRule.Load(rulePath);
+            _recordKeys = ProtocolRule.LoadEepromRecordKeys(rulePath, Model);
             _outdoor = AddOutdoor(rule, outdoor);
             for (int i = 0; i < indoor.Length; i++)
             {
@@ -132,7 +156,12 @@ namespace TalbeNia.Units
                         {
                             foreach (byte[] answer in Answer(frame))
                             {
-                                line.Write(answer);
+                                // A long answer (the EEPROM history) fills the line buffer: wait
+                                // for the program to read, up to a second a frame.
+                                for (int tries = 0; !line.Write(answer) && tries < 100; tries++)
+                                {
+                                    Thread.Sleep(10);
+                                }
                             }
                         }
                     }
@@ -212,6 +241,11 @@ namespace TalbeNia.Units
             Unit unit = new Unit();
             unit.Address = address;
             unit.Category = rule.First(c => address >= c.Min && address <= c.Max);
+            // DB codes 0x0000 to 0x003F, all 0.
+            for (int code = 0; code < 0x40; code++)
+            {
+                unit.Db[code] = 0;
+            }
             _units.Add(unit);
             return unit;
         }
@@ -270,11 +304,39 @@ namespace TalbeNia.Units
 
         /// <summary>
         /// The outdoor unit's answers to a request from the tool, as the protocol rule gives
-        /// them. Other frames get none.
+        /// them, a unit's answer to an EEPROM write and an indoor unit's answer to an option code
+        /// frame. Other frames get none.
         /// </summary>
         private static List<byte[]> Answer(byte[] request)
         {
             List<byte[]> answers = new List<byte[]>();
+            if (request[1] == ToolAddress && IndoorOption.IsRequest(request[3]) && _units.Any(u => u.Address == request[2] && u != _outdoor))
+            {
+                answers.Add(IndoorOption.Answer(request));
+                Console.WriteLine("Indoor option {0:X2} to {1:X2} answered", request[3], request[2]);
+                return answers;
+            }
+            if (request[1] == ToolAddress && request[3] == Control.Command && _units.Any(u => u.Address == request[2] && u != _outdoor))
+            {
+                Control.Apply(_units.First(u => u.Address == request[2]), request);
+                return answers;
+            }
+            Unit written = _units.FirstOrDefault(u => u.Address == request[2]);
+            if (request[1] == ToolAddress && request[3] == 0x68 && written != null)
+            {
+                // EEPROM write: D0-D1 DB code, D2-D3 value; refused for a code the unit has not.
+                int code = request[4] | request[5] << 8;
+                bool known = written.Db.ContainsKey(code);
+                if (known)
+                {
+                    written.Db[code] = request[6] | request[7] << 8;
+                }
+                int value = known ? written.Db[code] : 0;
+                answers.Add(Frame(written.Address, ToolAddress, 0x68,
+                    new byte[] { request[4], request[5], (byte)value, (byte)(value >> 8), (byte)(known ? 1 : 0), 0, 0, 0 }));
+                Console.WriteLine("EEPROM write to {0:X2}: DB {1:X4} = {2} {3}", written.Address, code, value, known ? "written" : "refused");
+                return answers;
+            }
             if (request[1] != ToolAddress || request[2] != _outdoor.Address)
             {
                 return answers;
@@ -285,15 +347,15 @@ namespace TalbeNia.Units
                 case 0x60:
                     // Block 0x11 holds the outdoor units' errors, 0x31 the indoor units', 0xF6 none.
                     answers.Add(Answer(0x60, 1));
-                    int number = 0;
                     foreach (byte block in new byte[] { 0x11, 0x31, 0xF6 })
                     {
                         answers.Add(Answer(block));
-                        foreach (int[] e in _errorHistory)
+                        for (int i = 0; i < _errorHistory.Length; i++)
                         {
+                            int[] e = _errorHistory[i];
                             if ((block == 0x11 && e[0] >= 0xC8 && e[0] <= 0xCF) || (block == 0x31 && (e[0] < 0xC8 || e[0] > 0xCF)))
                             {
-                                answers.Add(Answer(0x62, ++number, e[1] & 0xFF, e[1] >> 8, e[0]));
+                                answers.AddRange(RecordFrames(_errorTimes[i], e[1], e[0], e[3], _recordKeys));
                             }
                         }
                     }
@@ -305,7 +367,7 @@ namespace TalbeNia.Units
                     _outdoor.Category.Commands.SelectMany(c => c.Fields).First(f => f.ID == "RefrigerantResult")
                         .Items.TryGetValue((string)_outdoor.Values["RefrigerantResult"], out result);
                     answers.Add(Answer(0x64, 1));
-                    answers.Add(Answer(0x62, 1, (int)result, 0, _outdoor.Address));
+                    answers.AddRange(RecordFrames(DateTime.Now, (int)result, _outdoor.Address, 1, new List<string>()));
                     answers.Add(Answer(0x64, 0));
                     break;
                 case 0x65:
@@ -345,6 +407,40 @@ namespace TalbeNia.Units
             return answers;
         }
 
+        /// <summary>
+        /// The 0x62 frames of one EEPROM history record: the common part, then 2 bytes for each
+        /// key given, low byte first.
+        /// </summary>
+        private static List<byte[]> RecordFrames(DateTime time, int errorCode, int errorUnit, int coolHeat, List<string> keys)
+        {
+            int capacity = (int)Math.Round(10 * _units.Where(u => u.Values.ContainsKey("406")).Sum(u => Convert.ToDouble(u.Values["406"])));
+            List<byte> record = new List<byte>
+            {
+                (byte)(time.Year - 2000), (byte)time.Month, (byte)time.Day, (byte)time.Hour, (byte)time.Minute, (byte)time.Second,
+                (byte)errorCode, (byte)(errorCode >> 8), (byte)errorUnit, (byte)coolHeat, (byte)capacity, (byte)(capacity >> 8),
+            };
+            foreach (string key in keys)
+            {
+                int value;
+                _recordReadings.TryGetValue(key, out value);
+                record.Add((byte)value);
+                record.Add((byte)(value >> 8));
+            }
+
+            List<byte[]> frames = new List<byte[]>();
+            for (int i = 0; 7 * i < record.Count; i++)
+            {
+                byte[] data = new byte[8];
+                data[0] = (byte)i;
+                for (int j = 0; j < 7 && 7 * i + j < record.Count; j++)
+                {
+                    data[1 + j] = record[7 * i + j];
+                }
+                frames.Add(Frame(_outdoor.Address, ToolAddress, 0x62, data));
+            }
+            return frames;
+        }
+
         private static byte[] Answer(byte command, params int[] data)
         {
             byte[] bytes = new byte[8];
@@ -356,7 +452,7 @@ namespace TalbeNia.Units
         }
 
         /// <summary>0x32, sender, receiver, command, 8 data bytes, XOR of bytes 1 to 11, 0x34.</summary>
-        private static byte[] Frame(byte sender, byte receiver, byte command, byte[] data)
+        internal static byte[] Frame(byte sender, byte receiver, byte command, byte[] data)
         {
             byte[] frame = new byte[14];
             frame[0] = 0x32;

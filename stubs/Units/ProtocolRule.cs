@@ -1,6 +1,7 @@
 // Stand-in for the air-conditioning units: reads the protocol rule (Projects\RuleScript\
 // ProtocolRule.xml, format in the comment at its top) and encodes a unit's values into the data
-// bytes of its frames, so the frames always match what the program decodes.
+// bytes of its frames, so the frames always match what the program decodes; the EEPROM history
+// records take their keys from it too.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -132,6 +133,34 @@ namespace TalbeNia.Units
                 categories.Add(category);
             }
             return categories;
+        }
+
+        /// <summary>
+        /// The keys of the values in an EEPROM history record of the model, in their order.
+        /// </summary>
+        public static List<string> LoadEepromRecordKeys(string path, string model)
+        {
+            XmlDocument document = new XmlDocument();
+            document.Load(path);
+            List<string> keys = new List<string>();
+            foreach (XmlElement r in document.DocumentElement.SelectNodes("EepromRecord"))
+            {
+                if (r.GetAttribute("Model") != model)
+                {
+                    continue;
+                }
+                foreach (XmlElement v in r.SelectNodes("Values"))
+                {
+                    for (int n = Number(v, "First", 0); n <= Number(v, "Last", 0); n++)
+                    {
+                        foreach (string name in v.InnerText.Split(','))
+                        {
+                            keys.Add(v.GetAttribute("Prefix").Replace("{0}", n.ToString(CultureInfo.InvariantCulture)) + name.Trim());
+                        }
+                    }
+                }
+            }
+            return keys;
         }
 
         private static int Number(XmlElement element, string name, int defaultValue)
