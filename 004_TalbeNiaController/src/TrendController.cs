@@ -114,8 +114,9 @@ namespace TalbeNia.Controller
         {
             try
             {
-                // Only the list is cleared here; panes already docked are not removed by this
-                // method.
+                // The panes already docked are removed with the list, so that none is left to
+                // remove a new view that reuses its number when it closes.
+                foreach (DockableControlPane pane in _mainFrame._ultraDockManager.ControlPanes.Where(p => p.Tag as string == "TrendPane")) _mainFrame.RemovePanel(pane);
                 _trendViewList.Clear();
                 Reset();
                 TrendControllerSerializer tcs = new TrendControllerSerializer();
@@ -133,8 +134,7 @@ namespace TalbeNia.Controller
 
                         GadgetEntity matchingEntity = ServiceManager.DisplayService.GetGadgetEntity(displayKey);
 
-                        // Keys with no live entity are dropped here; nothing in this method queues
-                        // them.
+                        // Keys with no live entity wait in the view until their entity is added.
                         if (matchingEntity != null)
                         {
                             SelectedTrendView.GadgetEntities.Add(matchingEntity);
@@ -142,6 +142,7 @@ namespace TalbeNia.Controller
                         else
                         {
                             // should be generated later
+                            SelectedTrendView.KeysOfNotGeneratedGadgetEntity.Add(displayKey);
                         }
 
                         // Rebuilt once per key, so after the loop the gallery shows the last
@@ -314,6 +315,8 @@ namespace TalbeNia.Controller
                     MakeGalleryItem(e.ChangedItem);
                     break;
                 case ChangeType.Removed:
+                    // Rebuilt, so that item n keeps colour n after the items behind it move up.
+                    GenerateGalleryToolItems(SelectedTrendView);
                     break;
             }
         }
@@ -391,7 +394,7 @@ namespace TalbeNia.Controller
                         currentGadgetEntityList.Add(entity);
                     }
                 }
-                ServiceManager.DisplayService.SetGadgetEntitySelectable(1, currentGadgetEntityList, SelectionActivator.MouseClick);
+                ServiceManager.DisplayService.SetGadgetEntitySelectable(1, currentGadgetEntityList, SelectionActivator.Graph);
 
                 _isAddMode = true;
                 _uiAddItemButton.SharedProps.Caption = LocalText.GetInstance().GetAppText("MenuGraph_View_FinishAdding");
@@ -404,9 +407,11 @@ namespace TalbeNia.Controller
 
         void _uiDeleteItemButton_ToolClick(object sender, ToolClickEventArgs e)
         {
+            if (_uiSelectedItemsGallery.SelectedItem == null) return;
             // Placeholder items have a string tag, so entity is null for them and only the gallery
             // item is removed.
             GadgetEntity entity = _uiSelectedItemsGallery.SelectedItem.Tag as GadgetEntity;
+            string deletingKey = _uiSelectedItemsGallery.SelectedItem.Key;
 
             _uiSelectedItemsGallery.Items.Remove(_uiSelectedItemsGallery.SelectedItem);
 
@@ -417,8 +422,8 @@ namespace TalbeNia.Controller
                 _uiDeleteItemButton.SharedProps.Enabled = false;
             }
 
-            // SelectedItem is read after its item was removed from the gallery.
-            ServiceManager.DisplayService.RestoreSelectedToSelectable(0, _uiSelectedItemsGallery.SelectedItem.Key);
+            // The key was read before its item left the gallery, which clears the selection.
+            ServiceManager.DisplayService.RestoreSelectedToSelectable(0, deletingKey);
         }
 
         void _uiSelectedItemsGallery_GalleryToolItemClick(object sender, GalleryToolItemEventArgs e)
@@ -574,11 +579,12 @@ namespace TalbeNia.Controller
                     {
                         Debug.WriteLine("BINGO !! " + key.ToString());
 
+                        // Only the view that waited gets the entity; the selected view's gallery
+                        // is rebuilt, so that the entity takes its placeholder's place.
+                        view.KeysOfNotGeneratedGadgetEntity.Remove(key);
                         view.GadgetEntities.Add(e.Value);
-                        // The entity is also added to the selected view, so when that view is a
-                        // different one it ends up in both.
-                        SelectedTrendView.GadgetEntities.Add(e.Value);
-                        MakeGalleryItem(e.Value);
+                        if (view == SelectedTrendView) GenerateGalleryToolItems(view);
+                        break;
                     }
                 }
             }
@@ -588,7 +594,7 @@ namespace TalbeNia.Controller
         {
             // Selection changes count only while mouse-click selection is active, so other
             // selectors do not alter the trends.
-            if (ServiceManager.DisplayService.Selector != SelectionActivator.MouseClick) return;
+            if (ServiceManager.DisplayService.Selector != SelectionActivator.Graph) return;
 
             if (e.Value.Selected == true)
             {

@@ -66,8 +66,18 @@ namespace Infragistics.Win.UltraWinToolbars
         }
     }
 
+    public class AfterToolExitEditModeEventArgs : ToolEventArgs
+    {
+        public AfterToolExitEditModeEventArgs(ToolBase tool)
+            : base(tool)
+        {
+        }
+    }
+
     public delegate void ToolClickEventHandler(object sender, ToolClickEventArgs e);
     public delegate void BeforeToolDropdownEventHandler(object sender, BeforeToolDropdownEventArgs e);
+    public delegate void ToolEventHandler(object sender, ToolEventArgs e);
+    public delegate void AfterToolExitEditModeEventHandler(object sender, AfterToolExitEditModeEventArgs e);
 
     public class AppearancesLarge
     {
@@ -566,32 +576,183 @@ namespace Infragistics.Win.UltraWinToolbars
         public bool AllowAllUp { get; set; }
     }
 
-    /// <summary>
-    /// A drop-down gallery, drawn as a drop-down button.
-    /// </summary>
-    public class PopupGalleryTool : ToolBase
+    public class GalleryToolItemSettings
     {
-        public PopupGalleryTool(string key)
-            : base(key)
+        private Appearance _appearance = new Appearance();
+
+        public Appearance Appearance
         {
+            get { return _appearance; }
+        }
+    }
+
+    public class GalleryToolItem
+    {
+        private GalleryToolItemSettings _settings = new GalleryToolItemSettings();
+
+        public GalleryToolItem(string key, string title)
+        {
+            Key = key;
+            Title = title;
         }
 
-        protected override ToolStripItem CreateItem(bool inMenu)
+        public string Key { get; private set; }
+        public string Title { get; set; }
+        public object Tag { get; set; }
+
+        public GalleryToolItemSettings Settings
         {
-            ToolStripDropDownItem item = inMenu ? (ToolStripDropDownItem)new ToolStripMenuItem() : OnStrip(new ToolStripDropDownButton());
-            return MakeDropDown(item, entries => { });
+            get { return _settings; }
         }
     }
 
     /// <summary>
-    /// A text box, with its caption on a label before it.
+    /// The items of a gallery, keys ignoring case. Taking out the selected item clears the
+    /// gallery's selection.
+    /// </summary>
+    public class GalleryToolItemsCollection : IEnumerable<GalleryToolItem>
+    {
+        private PopupGalleryTool _gallery;
+        private List<GalleryToolItem> _items = new List<GalleryToolItem>();
+
+        internal GalleryToolItemsCollection(PopupGalleryTool gallery)
+        {
+            _gallery = gallery;
+        }
+
+        public int Count
+        {
+            get { return _items.Count; }
+        }
+
+        public bool Exists(string key)
+        {
+            return _items.Exists(item => string.Equals(item.Key, key, StringComparison.OrdinalIgnoreCase));
+        }
+
+        public GalleryToolItem Add(GalleryToolItem item)
+        {
+            _items.Add(item);
+            return item;
+        }
+
+        public void Remove(GalleryToolItem item)
+        {
+            _items.Remove(item);
+            if (_gallery.SelectedItem == item) _gallery.SelectedItem = null;
+        }
+
+        public void Clear()
+        {
+            _items.Clear();
+            _gallery.SelectedItem = null;
+        }
+
+        public IEnumerator<GalleryToolItem> GetEnumerator()
+        {
+            return _items.GetEnumerator();
+        }
+
+        IEnumerator IEnumerable.GetEnumerator()
+        {
+            return _items.GetEnumerator();
+        }
+    }
+
+    public class GalleryToolItemEventArgs : EventArgs
+    {
+        private GalleryToolItem _item;
+
+        public GalleryToolItemEventArgs(GalleryToolItem item)
+        {
+            _item = item;
+        }
+
+        public GalleryToolItem Item
+        {
+            get { return _item; }
+        }
+    }
+
+    public delegate void GalleryToolItemEventHandler(object sender, GalleryToolItemEventArgs e);
+
+    /// <summary>
+    /// A drop-down gallery, drawn as a drop-down button whose entries are the items in their
+    /// colours; clicking one selects it and raises GalleryToolItemClick.
+    /// </summary>
+    public class PopupGalleryTool : ToolBase
+    {
+        private GalleryToolItemsCollection _items;
+
+        public PopupGalleryTool(string key)
+            : base(key)
+        {
+            _items = new GalleryToolItemsCollection(this);
+        }
+
+        public GalleryToolItemsCollection Items
+        {
+            get { return _items; }
+        }
+
+        public GalleryToolItem SelectedItem { get; set; }
+
+        public event GalleryToolItemEventHandler GalleryToolItemClick;
+
+        protected override ToolStripItem CreateItem(bool inMenu)
+        {
+            ToolStripDropDownItem item = inMenu ? (ToolStripDropDownItem)new ToolStripMenuItem() : OnStrip(new ToolStripDropDownButton());
+            return MakeDropDown(item, entries =>
+            {
+                foreach (GalleryToolItem galleryItem in _items)
+                {
+                    // The item's colour as a swatch, on its lighter second colour.
+                    Bitmap swatch = new Bitmap(16, 16);
+                    using (Graphics g = Graphics.FromImage(swatch)) g.Clear(galleryItem.Settings.Appearance.BackColor);
+                    ToolStripMenuItem entry = new ToolStripMenuItem(galleryItem.Title, swatch);
+                    entry.BackColor = galleryItem.Settings.Appearance.BackColor2;
+                    entry.Checked = galleryItem == SelectedItem;
+                    GalleryToolItem clicked = galleryItem;
+                    entry.Click += (sender, e) =>
+                    {
+                        SelectedItem = clicked;
+                        if (GalleryToolItemClick != null) GalleryToolItemClick(this, new GalleryToolItemEventArgs(clicked));
+                    };
+                    entries.Add(entry);
+                }
+            });
+        }
+    }
+
+    /// <summary>
+    /// A text box, with its caption on a label before it. Leaving the box or pressing Enter after
+    /// an edit raises AfterToolExitEditMode.
     /// </summary>
     public class TextBoxTool : ToolBase
     {
+        private string _text = string.Empty;
+        private List<ToolStripTextBox> _boxes = new List<ToolStripTextBox>();
+        private bool _editing;
+
         public TextBoxTool(string key)
             : base(key)
         {
         }
+
+        public string Text
+        {
+            get { return _text; }
+            set
+            {
+                _text = value ?? string.Empty;
+                foreach (ToolStripTextBox box in _boxes)
+                {
+                    box.Text = _text;
+                }
+            }
+        }
+
+        public event AfterToolExitEditModeEventHandler AfterToolExitEditMode;
 
         internal override void AddItems(ToolStripItemCollection target, bool inMenu)
         {
@@ -604,16 +765,51 @@ namespace Infragistics.Win.UltraWinToolbars
             ToolStripTextBox textBox = new ToolStripTextBox();
             textBox.AutoSize = false;
             textBox.Width = 50;
+            // Mono's tool strip lays a text box out at its minimum width, otherwise 0.
+            textBox.TextBox.MinimumSize = new Size(50, 0);
+            textBox.Text = _text;
+            _boxes.Add(textBox);
+            textBox.Disposed += (sender, e) => _boxes.Remove(textBox);
+            textBox.TextChanged += (sender, e) =>
+            {
+                if (textBox.Text == _text) return;
+                _text = textBox.Text;
+                _editing = true;
+            };
+            textBox.KeyDown += (sender, e) =>
+            {
+                if (e.KeyCode == Keys.Enter) ExitEditMode();
+            };
+            textBox.Leave += (sender, e) => ExitEditMode();
             return textBox;
+        }
+
+        /// <summary>
+        /// Once per edit, so that a message shown by a handler, which takes the focus, does not
+        /// raise it again.
+        /// </summary>
+        private void ExitEditMode()
+        {
+            if (!_editing) return;
+            _editing = false;
+            if (AfterToolExitEditMode != null) AfterToolExitEditMode(this, new AfterToolExitEditModeEventArgs(this));
         }
     }
 
     /// <summary>
-    /// A drop-down list of its ValueList's items, with its caption on a label before it.
+    /// A drop-down list of its ValueList's items, with its caption on a label before it. Picking
+    /// an item raises ToolValueChanged.
     /// </summary>
     public class ComboBoxTool : ToolBase
     {
         private ValueList _valueList = new ValueList();
+
+        /// <summary>
+        /// The picked ValueListItem, or null.
+        /// </summary>
+        public object SelectedItem { get; set; }
+
+        public event ToolEventHandler ToolValueChanged;
 
         public ComboBoxTool(string key)
             : base(key)
@@ -641,6 +837,12 @@ namespace Infragistics.Win.UltraWinToolbars
             {
                 comboBox.Items.Add(valueListItem);
             }
+            comboBox.SelectedItem = SelectedItem;
+            comboBox.ComboBox.SelectionChangeCommitted += (sender, e) =>
+            {
+                SelectedItem = comboBox.SelectedItem;
+                if (ToolValueChanged != null) ToolValueChanged(this, new ToolEventArgs(this));
+            };
             return comboBox;
         }
     }

@@ -72,6 +72,70 @@ namespace Infragistics.Win.UltraWinDock
         {
             get { return _dockAreas; }
         }
+
+        /// <summary>
+        /// The panes docked in all areas.
+        /// </summary>
+        public IEnumerable<DockableControlPane> ControlPanes
+        {
+            get
+            {
+                List<DockableControlPane> panes = new List<DockableControlPane>();
+                foreach (DockAreaPane area in _dockAreas)
+                {
+                    panes.AddRange(area.Panes);
+                }
+                return panes;
+            }
+        }
+
+        /// <summary>
+        /// Raised when a pane is activated: by its Activate, or by a click on its caption or its
+        /// control.
+        /// </summary>
+        public event ControlPaneEventHandler PaneActivate;
+
+        /// <summary>
+        /// Shows the pane's caption as the active one and raises PaneActivate.
+        /// </summary>
+        internal void ActivatePane(DockableControlPane pane)
+        {
+            foreach (DockableControlPane other in ControlPanes)
+            {
+                other.CaptionBar.BackColor = other == pane ? SystemColors.ActiveCaption : SystemColors.InactiveCaption;
+            }
+            if (PaneActivate != null) PaneActivate(this, new ControlPaneEventArgs(pane));
+        }
+    }
+
+    public enum PropertyIds
+    {
+        Active
+    }
+
+    public class ControlPaneEventArgs : EventArgs
+    {
+        private DockableControlPane _pane;
+
+        public ControlPaneEventArgs(DockableControlPane pane)
+        {
+            _pane = pane;
+        }
+
+        public DockableControlPane Pane
+        {
+            get { return _pane; }
+        }
+    }
+
+    public delegate void ControlPaneEventHandler(object sender, ControlPaneEventArgs e);
+
+    public class PaneSettings
+    {
+        /// <summary>
+        /// Kept only; every pane shows its close button.
+        /// </summary>
+        public DefaultableBoolean AllowClose { get; set; }
     }
 
     public class DockAreasCollection : IEnumerable<DockAreaPane>
@@ -276,21 +340,24 @@ namespace Infragistics.Win.UltraWinDock
     }
 
     /// <summary>
-    /// A pane holding one control under a caption bar whose button closes the pane.
+    /// A pane holding one control under a caption bar whose button closes the pane; the close
+    /// button then raises SubObjectPropChanged with PropertyIds.Active.
     /// </summary>
     public class DockableControlPane
     {
         private string _key;
         private Control _control;
         private Label _caption = new Label();
+        private PaneSettings _settings = new PaneSettings();
         internal Panel Panel = new Panel();
+        internal Panel CaptionBar = new Panel();
         internal int CaptionHeight = 20;
 
         public DockableControlPane(string key)
         {
             _key = key;
 
-            Panel captionBar = new Panel();
+            Panel captionBar = CaptionBar;
             captionBar.Dock = DockStyle.Top;
             captionBar.Height = CaptionHeight;
             captionBar.BackColor = SystemColors.ActiveCaption;
@@ -306,7 +373,12 @@ namespace Infragistics.Win.UltraWinDock
             closeButton.Cursor = Cursors.Hand;
             closeButton.Dock = DockStyle.Right;
             closeButton.Width = CaptionHeight;
-            closeButton.Click += (sender, e) => Close();
+            closeButton.Click += (sender, e) =>
+            {
+                Close();
+                if (SubObjectPropChanged != null) SubObjectPropChanged(new Infragistics.Shared.PropChangeInfo(this, PropertyIds.Active));
+            };
+            _caption.Click += (sender, e) => Activate();
 
             captionBar.Controls.Add(_caption);
             captionBar.Controls.Add(closeButton);
@@ -326,6 +398,13 @@ namespace Infragistics.Win.UltraWinDock
 
         public object Tag { get; set; }
 
+        public PaneSettings Settings
+        {
+            get { return _settings; }
+        }
+
+        public event Infragistics.Shared.SubObjectPropChangeEventHandler SubObjectPropChanged;
+
         /// <summary>
         /// The pane's extent while docked: its height in a top or bottom area, its width at a side.
         /// </summary>
@@ -338,10 +417,18 @@ namespace Infragistics.Win.UltraWinDock
             {
                 if (_control != null) Panel.Controls.Remove(_control);
                 _control = value;
+                // With no size given, the pane takes the control's own size.
+                if (Size.IsEmpty) Size = _control.Size;
                 _control.Dock = DockStyle.Fill;
                 Panel.Controls.Add(_control);
                 _control.BringToFront();
+                _control.MouseDown += (sender, e) => Activate();
             }
+        }
+
+        public void Activate()
+        {
+            if (Area != null && Area.Manager != null) Area.Manager.ActivatePane(this);
         }
 
         internal DockAreaPane Area { get; set; }

@@ -44,6 +44,10 @@ namespace Infragistics.Win.UltraWinToolbars
 
             TabControl.Dock = DockStyle.Top;
             TabControl.Height = 96;
+            TabControl.Selecting += (sender, e) =>
+            {
+                if (BeforeRibbonTabSelected != null && e.TabPage != null) BeforeRibbonTabSelected(this, new BeforeRibbonTabSelectedEventArgs((RibbonTab)e.TabPage.Tag));
+            };
         }
 
         public UltraToolbarsManager(IContainer container)
@@ -86,7 +90,25 @@ namespace Infragistics.Win.UltraWinToolbars
         }
 
         public event CancelEventHandler BeforeApplicationMenuDropDown;
+        public event BeforeRibbonTabSelectedEventHandler BeforeRibbonTabSelected;
     }
+
+    public class BeforeRibbonTabSelectedEventArgs : EventArgs
+    {
+        private RibbonTab _tab;
+
+        public BeforeRibbonTabSelectedEventArgs(RibbonTab tab)
+        {
+            _tab = tab;
+        }
+
+        public RibbonTab Tab
+        {
+            get { return _tab; }
+        }
+    }
+
+    public delegate void BeforeRibbonTabSelectedEventHandler(object sender, BeforeRibbonTabSelectedEventArgs e);
 
     /// <summary>
     /// A keyed list whose keys ignore case.

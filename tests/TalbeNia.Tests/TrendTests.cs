@@ -1,0 +1,101 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using Infragistics.Win.UltraWinDock;
+using Infragistics.Win.UltraWinToolbars;
+using TalbeNia.Controller;
+using TalbeNia.Service;
+using TalbeNia.Shared;
+using TalbeNia.View;
+using Xunit;
+
+namespace TalbeNia.Tests
+{
+    public class TrendTests : IDisposable
+    {
+        private readonly MainFrame _frame;
+        private readonly TrendController _controller;
+        private readonly string _layout = Path.GetTempFileName();
+
+        public TrendTests()
+        {
+            ProgramFolder.Enter();
+            // A new display service, so that no controller of another test hears its entities.
+            ServiceManager.Initialize();
+            _frame = new MainFrame();
+            _controller = new TrendController(_frame);
+        }
+
+        public void Dispose()
+        {
+            _frame.Dispose();
+            File.Delete(_layout);
+        }
+
+        private List<ITrendView> ShownViews()
+        {
+            return _frame._ultraDockManager.ControlPanes.Where(p => p.Tag as string == "TrendPane").Select(p => (ITrendView)p.Control).ToList();
+        }
+
+        /// <summary>
+        /// Saves views holding these keys, as the program saves its trends.
+        /// </summary>
+        private void SaveLayout(params DisplayKEY[][] views)
+        {
+            SortedList<int, ITrendView> list = new SortedList<int, ITrendView>();
+            foreach (DisplayKEY[] keys in views)
+            {
+                TrendViewUI view = new TrendViewUI();
+                view.Number = list.Count + 1;
+                foreach (DisplayKEY key in keys) view.KeysOfNotGeneratedGadgetEntity.Add(key);
+                list.Add(view.Number, view);
+            }
+            new TrendControllerSerializer().Serialize(list, _layout);
+        }
+
+        [Fact]
+        public void LoadedTrendsReplaceTheShownOnesAndAreSavedAgainAsTheyWere()
+        {
+            SaveLayout(new[] { new DisplayKEY(200, "#COMM_SND_ADDR"), new DisplayKEY(32, "406") }, new DisplayKEY[0], new[] { new DisplayKEY(34, "HotWaterSetTemp") });
+
+            _controller.Deserialize(_layout);
+            _controller.Deserialize(_layout);
+            List<ITrendView> views = ShownViews();
+            Assert.Equal(new[] { 1, 2, 3 }, views.Select(v => v.Number));
+
+            // No unit has sent yet: every key waits in its view, and is saved again.
+            Assert.Equal(new[] { "#COMM_SND_200", "32_406" }, views[0].KeysOfNotGeneratedGadgetEntity.Select(k => k.ToString()));
+            string saved = File.ReadAllText(_layout);
+            _controller.Serialize(_layout);
+            Assert.Equal(saved, File.ReadAllText(_layout));
+        }
+
+        [Fact]
+        public void AWaitedEntityGoesToItsViewOnlyAndTheGalleryDeletesIt()
+        {
+            SaveLayout(new[] { new DisplayKEY(32, "406") }, new[] { new DisplayKEY(33, "406") });
+            _controller.Deserialize(_layout);
+            List<ITrendView> views = ShownViews();
+
+            // The second view, made last, is the selected one.
+            GadgetEntity entity = new GadgetEntity(new DisplayKEY(32, "406"), new Metric(), false);
+            ServiceManager.DisplayService.OnGagetValueEntityAdded(entity);
+            Assert.Equal(new[] { entity }, views[0].GadgetEntities);
+            Assert.Empty(views[0].KeysOfNotGeneratedGadgetEntity);
+            Assert.Empty(views[1].GadgetEntities);
+
+            // Deleting the selected gallery item of the first view takes the entity out.
+            _frame._ultraDockManager.ControlPanes.First().Activate();
+            PopupGalleryTool gallery = (PopupGalleryTool)_frame._uiRibbonManager.Tools["TrendSelectedItems"];
+            gallery.SelectedItem = gallery.Items.Single(item => item.Tag == entity);
+            ToolStripItem delete = _frame.Controls.OfType<TabControl>().Single().TabPages.Cast<TabPage>()
+                .SelectMany(page => page.Controls.OfType<ToolStrip>()).SelectMany(strip => strip.Items.Cast<ToolStripItem>())
+                .Single(item => item.Text == "Delete Item");
+            delete.PerformClick();
+            Assert.Empty(views[0].GadgetEntities);
+            Assert.Empty(gallery.Items);
+        }
+    }
+}
