@@ -126,6 +126,7 @@ namespace TalbeNia.Tests
                 Assert.True(FileControl.ValidDVRFile(path));
 
                 ServiceManager.DeviceUnitService.Initialize();
+                ServiceManager.ReservedWordService.Initialize();
                 int replayedFrom = recorded.Count;
                 ManualResetEvent ended = new ManualResetEvent(false);
                 ServiceManager.ReplayService.ReplayStateChanged += (sender, e) =>
