@@ -13,13 +13,14 @@ namespace TalbeNia.Tests
     {
         public static Project StartServices()
         {
-            // Events are then raised on the thread that feeds the bytes (or plays the recording).
-            SynchronizationContext.SetSynchronizationContext(null);
             ProgramFolder.Enter();
             if (ServiceManager.CommunicationService == null)
             {
                 ServiceManager.Initialize();
             }
+            // Events are then raised on the thread that feeds the bytes (or plays the recording);
+            // the services' first start may have installed the Windows Forms context.
+            SynchronizationContext.SetSynchronizationContext(null);
             Project project = ServiceManager.ConfigService.GetProjectByKey("DVM S");
             ServiceManager.CurrentProject = project;
             ServiceManager.CommunicationService.Close();
