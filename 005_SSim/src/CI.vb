@@ -1,4 +1,4 @@
-Module CI
+Public Module CI
 
     Public Enum enmJudgeDOE
         판정불가 = 0

@@ -37,15 +37,15 @@ Public Class Result
             lblJudgement.Text = IIf(language.ToString = "ko", "적정", "Titration")
 
             Select Case IsJudgeSim
-                Case CI.enmJudgeDOE.IsShortage
+                Case CI.enmJudgeDOE.부족
                     lblJudgement.Text = IIf(language.ToString = "ko", "부족", "Shortage")
                     ' The colours come from the hidden lblNGColor and lblOKColor labels, so they
                     ' are changed in the designer.
                     lblJudgement.BackColor = lblNGColor.BackColor
-                Case CI.enmJudgeDOE.IsTitration
+                Case CI.enmJudgeDOE.적정
                     lblJudgement.Text = IIf(language.ToString = "ko", "적정", "Titration")
                     lblJudgement.BackColor = lblOKColor.BackColor
-                Case CI.enmJudgeDOE.IsExeess
+                Case CI.enmJudgeDOE.과다
                     lblJudgement.Text = IIf(language.ToString = "ko", "과다", "Plethora")
                     lblJudgement.BackColor = Color.Blue
             End Select

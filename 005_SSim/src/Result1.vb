@@ -34,14 +34,14 @@ Public Class Result1
             ' then keeps whatever the previous call set.
             Me.lblJudgement.Text = IIf(language.ToString = "ko", "적정", "Titration")
             Select Case IsJudgeSim
-                Case CI.enmJudgeDOE.소용량
+                Case CI.enmJudgeDOE.부족
                     Me.lblJudgement.Text = IIf(language.ToString = "ko", "부족", "Shortage")
                     ' Colours come from hidden designer labels, so they are set in the designer.
                     Me.lblJudgement.BackColor = lblNGColor.BackColor
-                Case CI.enmJudgeDOE.적정용량
+                Case CI.enmJudgeDOE.적정
                     Me.lblJudgement.Text = IIf(language.ToString = "ko", "적정", "Titration")
                     Me.lblJudgement.BackColor = lblOKColor.BackColor
-                Case CI.enmJudgeDOE.과대용량
+                Case CI.enmJudgeDOE.과다
                     Me.lblJudgement.Text = IIf(language.ToString = "ko", "과다", "Plethora")
                     Me.lblJudgement.BackColor = Color.Blue
             End Select

@@ -139,11 +139,10 @@ Public Class frmRef
         dvmData.IdList.Clear()
         If Not idDatas Is Nothing Then
 
-
+            dvmData.IDCount = 0
             ' idDatas is indexed by the same position as idUnits, so it must hold at least one
             ' entry per indoor unit, in the same order.
             For i = 0 To idCount - 1
-                dvmData.IDCount = 0
                 Dim idDevice As DeviceUnit = idUnits(i)
 
                 Const FCU_CODE As Integer = 51
@@ -480,7 +479,7 @@ Public Class frmRef
         For i = 0 To dvmData.IdList.Count - 1
             Dim Idu As CIdUnit = dvmData.IdList(i)
 
-            Dim nFamily As Integer
+            Dim nFamily As Integer = -1
             ' Project codes are grouped into families by their tens digit, except that 50 alone is
             ' family 4 and 51-59 are family 5. For example, the FCU code 51 looks up family 5.
             Select Case Idu.ProjectCode
@@ -568,7 +567,7 @@ Public Class frmRef
         ' are preferred over the installed defaults at the next Load.
         If Not My.Computer.FileSystem.DirectoryExists(MyDocuments) Then My.Computer.FileSystem.CreateDirectory(MyDocuments)
 
-        If Not DalriNor.opt Is Nothing Then
+        If FormLoad And Not DalriNor.opt Is Nothing Then
             DalriNor.opt.SaveXml(OptPath)
         End If
 
