@@ -567,11 +567,10 @@ namespace TalbeNia.Service
                     _eepromRecord.Add(frame[i]);
                 }
 
-                // A refrigerant result is the record's common part only.
-                List<string> keys = _receivePacketType == ReceivePacketType.RefrigerantResult ? new List<string>() : _eepromRecordKeys;
-                if (_eepromRecord.Count >= EepromRecordHeaderLength + 2 * keys.Count)
+                // A refrigerant result record has the layout of the history records.
+                if (_eepromRecord.Count >= EepromRecordHeaderLength + 2 * _eepromRecordKeys.Count)
                 {
-                    Dictionary<string, string> record = ParseEepromRecord(_eepromRecord.ToArray(), keys);
+                    Dictionary<string, string> record = ParseEepromRecord(_eepromRecord.ToArray(), _eepromRecordKeys);
                     _eepromRecord.Clear();
                     if (ErrorHistroyPacketParsed != null)
                     {

@@ -158,6 +158,7 @@ namespace TalbeNia.Controller
                     RequestDvmSHistory();
                     break;
                 case UserInterationState.RefrigerantOpenRequesting:
+                    ShowRefrigerantDetect();
                     break;
             }
         }

@@ -4,6 +4,9 @@
 // requests (0x60, 0x64 to 0x67 of the protocol rule) from its stored history, each unit an
 // EEPROM write (0x68) to the DB values it has, the indoor units the option code frames
 // (IndoorOption.cs). The frames are encoded by the protocol rule the program decodes with.
+// Each time the tool opens the line the outdoor unit runs its refrigerant detection: steps 0 to 8,
+// a few seconds each, then the result Completed; --micom sets its main software version (older
+// than 13-02-06 and the program's Refrigerant Detect refuses it).
 //
 // Mono's SerialPort can't open a pseudo-terminal on this Linux as it is: the modem-line ioctl
 // it makes on opening fails (ENOTTY), and glibc refuses the even parity a pseudo-terminal can't
@@ -12,7 +15,7 @@
 // with MONO_CONFIG set to it; the line is already raw, as the stand-in set it.
 //
 //   mono Units.exe [--link /dev/ttyUSB9] [--rule path] [--outdoor C8] [--indoor 20,21,22]
-//                  [--hydro 22] [--period 1000]
+//                  [--hydro 22] [--period 1000] [--micom 13-02-06]
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -42,7 +45,8 @@ namespace TalbeNia.Units
 
         // The outdoor unit's stored history: unit address, error code, key operation code,
         // cool/heat (1 cool, 2 heat); when each error came; the readings stored with the errors
-        // in the EEPROM records of the model (the other values of a record are 0).
+        // and with the refrigerant detection in the EEPROM records of the model (pressures in
+        // 0.1 kgf/cm2; the other values of a record are 0).
         private static int[][] _errorHistory =
         {
             new int[] { 0xC8, 554, 0x0D, 1 },
@@ -62,13 +66,17 @@ namespace TalbeNia.Units
         private static Dictionary<string, int> _recordReadings = new Dictionary<string, int>
         {
             { "Unit1-운전모드", 1 }, { "Unit1-운전용량", 10 }, { "Unit1-마력", 10 }, { "Unit1-Comp수", 2 },
-            { "Unit1-실외팬", 8 }, { "Unit1-현재주파수1", 62 }, { "Unit1-고압", 28 }, { "Unit1-저압", 8 },
-            { "Unit1-토출1 온도", 78 }, { "Unit1-실외 온도", 31 }, { "Unit1-Main EEV", 1200 },
+            { "Unit1-실외팬", 8 }, { "Unit1-현재주파수1", 62 }, { "Unit1-현재주파수2", 58 }, { "Unit1-고압", 271 },
+            { "Unit1-저압", 90 }, { "Unit1-토출1 온도", 78 }, { "Unit1-토출2 온도", 76 }, { "Unit1-IPM1 온도", 55 },
+            { "Unit1-IPM2 온도", 53 }, { "Unit1-실외 온도", 31 }, { "Unit1-CondOut", 40 }, { "Unit1-액관온도", 38 },
+            { "Unit1-Suction 온도", 12 }, { "Unit1-Main EEV", 1200 },
             { "EPIn0RoomTemp", 25 }, { "EPIn0EvaInTemp", 9 }, { "EPIn0EvaOutTemp", 12 }, { "EPIn0EEV", 350 },
             { "EPIn1RoomTemp", 27 }, { "EPIn1EvaInTemp", 10 }, { "EPIn1EvaOutTemp", 13 }, { "EPIn1EEV", 420 },
             { "EPIn2RoomTemp", 24 }, { "EPIn2EvaInTemp", 8 }, { "EPIn2EvaOutTemp", 11 }, { "EPIn2EEV", 280 },
         };
         private static int _keyResetCount = 300;
+        private const int RefrigerantStepSeconds = 4;
+        private static DateTime _refrigerantStart;
 
         // Values that drift each period: ID, lowest, highest, largest step.
         private static object[][] _drifts =
@@ -93,6 +101,7 @@ namespace TalbeNia.Units
             byte[] indoor = { 0x20, 0x21, 0x22 };
             byte[] hydro = { 0x22 };
             int period = 1000;
+            string micom = "13-02-06";
             for (int i = 0; i + 1 < args.Length; i += 2)
             {
                 switch (args[i])
@@ -103,13 +112,14 @@ namespace TalbeNia.Units
                     case "--indoor": indoor = Hex(args[i + 1]); break;
                     case "--hydro": hydro = Hex(args[i + 1]); break;
                     case "--period": period = int.Parse(args[i + 1], CultureInfo.InvariantCulture); break;
+                    case "--micom": micom = args[i + 1]; break;
                     default: Console.Error.WriteLine("unknown option " + args[i]); return 2;
                 }
             }
 
             List<CategoryRule> rule = ProtocolRule.Load(rulePath);
             _recordKeys = ProtocolRule.LoadEepromRecordKeys(rulePath, Model);
-            _outdoor = AddOutdoor(rule, outdoor);
+            _outdoor = AddOutdoor(rule, outdoor, micom);
             for (int i = 0; i < indoor.Length; i++)
             {
                 AddIndoor(rule, indoor[i], i, Array.IndexOf(hydro, indoor[i]) >= 0);
@@ -138,6 +148,7 @@ namespace TalbeNia.Units
                         Console.WriteLine(connected ? "Port opened" : "Port closed");
                         wasConnected = connected;
                         received.Clear();
+                        _refrigerantStart = DateTime.Now;
                     }
                     if (!connected)
                     {
@@ -169,6 +180,7 @@ namespace TalbeNia.Units
                     {
                         next = DateTime.Now.AddMilliseconds(period);
                         Drift();
+                        DetectRefrigerant();
                         foreach (Unit unit in _units)
                         {
                             foreach (byte[] frame in DataFrames(unit))
@@ -194,11 +206,11 @@ namespace TalbeNia.Units
             return path;
         }
 
-        private static Unit AddOutdoor(List<CategoryRule> rule, byte address)
+        private static Unit AddOutdoor(List<CategoryRule> rule, byte address, string micom)
         {
             Unit unit = AddUnit(rule, address);
-            Set(unit, "807", 10, "802", "Cool", "RefrigerantResult", "Completed", "RefrigerantProcess", 0,
-                "Outdoor_MicomVersion", "13-02-06", "Outdoor_SubMicomVersion", "12-11-20",
+            Set(unit, "807", 10, "802", "Cool", "RefrigerantResult", "Not executed", "RefrigerantProcess", 0,
+                "Outdoor_MicomVersion", micom, "Outdoor_SubMicomVersion", "12-11-20",
                 "Outdoor_SerialNumber", "0TE3PA" + address.ToString("X2"),
                 "AutoCheck_RunComp1", "OK", "AutoCheck_OperMode", "Cool", "AutoCheck_CheckLevel", 1,
                 "AutoCheck_Dsh", 25, "AutoCheck_CurrentComp1", 12.3, "AutoCheck_CurrentComp2", 11.8,
@@ -214,21 +226,23 @@ namespace TalbeNia.Units
 
         private static void AddIndoor(List<CategoryRule> rule, byte address, int index, bool hydro)
         {
-            // Model, capacity (x100 W), rated cooling and heating capacity (x0.1 kW).
+            // Model, capacity (x100 W), rated cooling and heating capacity (x0.1 kW), and 215-16:
+            // the place of the capacity in SSim's table of the smaller units (5500, 7200, 2800 W;
+            // an FCU's capacity is its CAPACITY_SUBMODE).
             object[][] models =
             {
-                new object[] { "4Way Cassette", 56, 5.6, 6.3 },
-                new object[] { "Duct", 71, 7.1, 8.0 },
-                new object[] { "1Way Cassette", 28, 2.8, 3.2 },
-                new object[] { "FCU", 36, 3.6, 4.0 },
+                new object[] { "4Way Cassette", 56, 5.6, 6.3, 10 },
+                new object[] { "Duct", 71, 7.1, 8.0, 12 },
+                new object[] { "1Way Cassette", 28, 2.8, 3.2, 3 },
+                new object[] { "FCU", 36, 3.6, 4.0, 5 },
             };
             object[] model = models[index % models.Length];
             Unit unit = AddUnit(rule, address);
             Set(unit, "CK0001", 1, "2050", 0, "2051", 1, "2052", 0, "2053", 0, "2054", 0, "2055", 0,
                 "CK0003", 22 + index, "CK0004", index % 2 == 0 ? "Auto" : "Mid",
                 "Model", model[0], "CAPACITY_SUBMODE", model[1], "406", model[2],
-                "215-11", model[2], "215-12", model[3], "215-13", 10, "215-14", 12, "215-15", 15,
-                "215-16", 8, "215-17", 9, "215-18", model[2],
+                "215-11", model[2], "215-12", model[3], "215-13", 3, "215-14", 12, "215-15", 15,
+                "215-16", model[4], "215-17", 9, "215-18", model[2],
                 "Indoor_SerialNumber", "0AC4IN" + address.ToString("X2"));
             if (hydro)
             {
@@ -273,6 +287,17 @@ namespace TalbeNia.Units
                     }
                 }
             }
+        }
+
+        /// <summary>
+        /// The outdoor unit's refrigerant detection since the line opened: steps 0 (not started)
+        /// to 8, each RefrigerantStepSeconds long, then Completed with the step left at 8.
+        /// </summary>
+        private static void DetectRefrigerant()
+        {
+            int step = Math.Min(8, (int)(DateTime.Now - _refrigerantStart).TotalSeconds / RefrigerantStepSeconds);
+            bool done = DateTime.Now - _refrigerantStart >= TimeSpan.FromSeconds(9 * RefrigerantStepSeconds);
+            Set(_outdoor, "RefrigerantProcess", step, "RefrigerantResult", done ? "Completed" : "Not executed");
         }
 
         /// <summary>
@@ -362,12 +387,13 @@ namespace TalbeNia.Units
                     answers.Add(Answer(0x60, 0));
                     break;
                 case 0x64:
-                    // One record: the result of the last refrigerant detection as its code.
+                    // One record: the result of the last refrigerant detection as its code, and
+                    // the readings.
                     long result;
                     _outdoor.Category.Commands.SelectMany(c => c.Fields).First(f => f.ID == "RefrigerantResult")
                         .Items.TryGetValue((string)_outdoor.Values["RefrigerantResult"], out result);
                     answers.Add(Answer(0x64, 1));
-                    answers.AddRange(RecordFrames(DateTime.Now, (int)result, _outdoor.Address, 1, new List<string>()));
+                    answers.AddRange(RecordFrames(DateTime.Now, (int)result, _outdoor.Address, 1, _recordKeys));
                     answers.Add(Answer(0x64, 0));
                     break;
                 case 0x65:
