@@ -108,7 +108,7 @@ namespace TalbeNia.Controller
             }
         }
 
-        private static byte[] BuildControlFrame(byte address, Action action, string value, bool flag)
+        internal static byte[] BuildControlFrame(byte address, Action action, string value, bool flag)
         {
             byte[] frame = new byte[PacketDefinition.PACKETLENGTH];
             frame[0] = PacketDefinition.STARTMARK;
