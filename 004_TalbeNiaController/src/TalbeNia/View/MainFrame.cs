@@ -167,6 +167,8 @@ namespace TalbeNia.View
             this.Text = localText.GetAppText("Idiom_ProgramName");
             this.Size = new Size(1024, 768);
             this.StartPosition = FormStartPosition.CenterScreen;
+            // The ribbon tabs are wider than this size; opened full screen, every tool shows.
+            this.WindowState = FormWindowState.Maximized;
         }
 
         /// <summary>
