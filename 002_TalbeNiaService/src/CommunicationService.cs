@@ -192,7 +192,17 @@ namespace TalbeNia.Service
         {
             if (_serialPort != null && _serialPort.IsOpen)
             {
-                _serialPort.Write(frame, 0, frame.Length);
+                try
+                {
+                    _serialPort.Write(frame, 0, frame.Length);
+                }
+                catch (Exception ex)
+                {
+                    // A line with nothing at its other end refuses the write; the frame is lost as
+                    // on a silent line, so the request ends in its own timeout.
+                    SystemLogger.WriteLine(ex, false);
+                    return;
+                }
                 if (PacketSent != null)
                 {
                     PacketSent(this, new PacketSentEventArgs(frame));
