@@ -297,6 +297,11 @@ namespace Infragistics.Win.UltraWinToolbars
                 if (!tabControl.TabPages.Contains(tab.TabPage)) tabControl.TabPages.Insert(page, tab.TabPage);
                 page++;
             }
+            // Mono's tab control leaves a page taken off or put in at the selected index hidden,
+            // as the index does not change: the page there is selected afresh.
+            int selected = tabControl.SelectedIndex;
+            tabControl.SelectedIndex = -1;
+            tabControl.SelectedIndex = selected;
         }
     }
 
