@@ -64,8 +64,8 @@ namespace TalbeNia.Units
             return Program.Frame(address, 0xD0, (byte)(command + 0x10), data);
         }
 
-        // A code that differs between the units and the groups, e.g. unit 0x21, product:
-        // "010000" "112100" "200000" "300010".
+        // A code that differs between the units and the groups, e.g. unit 0x01, product:
+        // "010000" "110100" "200000" "300010".
         private static byte[] Code(byte address, int group)
         {
             string text = string.Format("0{0}0000" + "1{0}{1:X2}00" + "200000" + "3000{0}0", group, address);

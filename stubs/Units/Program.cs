@@ -14,8 +14,8 @@
 // with set_attributes and set_signal of MonoPosixHelper mapped to isatty. The program is started
 // with MONO_CONFIG set to it; the line is already raw, as the stand-in set it.
 //
-//   mono Units.exe [--link /dev/ttyUSB9] [--rule path] [--outdoor C8] [--indoor 20,21,22]
-//                  [--hydro 22] [--period 1000] [--micom 13-02-06]
+//   mono Units.exe [--link /dev/ttyUSB9] [--rule path] [--outdoor C8] [--indoor 00,01,02]
+//                  [--hydro 02] [--period 1000] [--micom 13-02-06]
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -50,8 +50,8 @@ namespace TalbeNia.Units
         private static int[][] _errorHistory =
         {
             new int[] { 0xC8, 554, 0x0D, 1 },
-            new int[] { 0x20, 201, 0x10, 1 },
-            new int[] { 0x21, 121, 0x15, 2 },
+            new int[] { 0x00, 201, 0x10, 1 },
+            new int[] { 0x01, 121, 0x15, 2 },
             new int[] { 0xC8, 416, 0x01, 2 },
         };
         private static DateTime[] _errorTimes =
@@ -98,8 +98,8 @@ namespace TalbeNia.Units
                 rulePath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../001_TalbeNiaShared/Data/Projects/RuleScript/ProtocolRule.xml");
             }
             byte outdoor = 0xC8;
-            byte[] indoor = { 0x20, 0x21, 0x22 };
-            byte[] hydro = { 0x22 };
+            byte[] indoor = { 0x00, 0x01, 0x02 };
+            byte[] hydro = { 0x02 };
             int period = 1000;
             string micom = "13-02-06";
             for (int i = 0; i + 1 < args.Length; i += 2)

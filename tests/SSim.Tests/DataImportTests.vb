@@ -24,7 +24,7 @@ Public Class DataImportTests
     End Function
 
     ''' <summary>
-    ''' Outdoor 0xC8 of 10 HP; indoor 0x20 an FCU of 3600 W (submode 36) and indoor 0x21 a duct
+    ''' Outdoor 0xC8 of 10 HP; indoor 0x00 an FCU of 3600 W (submode 36) and indoor 0x01 a duct
     ''' whose 215 volumes (9, 3) pick in_FHP(3) = 14500 W. Each indoor unit keeps its own key.
     ''' </summary>
     <Fact>
@@ -42,12 +42,12 @@ Public Class DataImportTests
         ServiceManager.CommunicationService.Close()
         ServiceManager.DeviceUnitService.Initialize()
         Dim dvr As String = System.IO.Path.GetTempFileName()
-        System.IO.File.WriteAllLines(dvr, {"DVR1" & vbTab & "DVM S", Line(&HC8, &H20, &H20, 10, 3, 1, 0),
-            Line(&H20, &HC8, &H41, 51, 36, 36), Line(&H21, &HC8, &H41, 70, 0, 0), Line(&H21, &HC8, &H42, 0, 0, 9, 0, 0, 3)})
+        System.IO.File.WriteAllLines(dvr, {"DVR1" & vbTab & "DVM S", Line(&HC8, &H0, &H20, 10, 3, 1, 0),
+            Line(&H0, &HC8, &H41, 51, 36, 36), Line(&H1, &HC8, &H41, 70, 0, 0), Line(&H1, &HC8, &H42, 0, 0, 9, 0, 0, 3)})
         Assert.True(ServiceManager.ReplayService.Load(dvr))
         ServiceManager.CommunicationService.Open(project, CommunicationType.FileReplay, 0)
         Dim sw As Stopwatch = Stopwatch.StartNew()
-        Do Until ServiceManager.DeviceUnitService.HasDevice(&H21) AndAlso ServiceManager.DeviceUnitService.GetDeviceUnit(&H21).DataEntities.ContainsKey("215-16") OrElse sw.ElapsedMilliseconds > 5000
+        Do Until ServiceManager.DeviceUnitService.HasDevice(&H1) AndAlso ServiceManager.DeviceUnitService.GetDeviceUnit(&H1).DataEntities.ContainsKey("215-16") OrElse sw.ElapsedMilliseconds > 5000
             System.Threading.Thread.Sleep(10)
         Loop
         System.IO.File.Delete(dvr)

@@ -13,13 +13,13 @@ namespace TalbeNia.Tests
     public class CommunicationTests
     {
         // Outdoor 0xC8: capacity 10 HP, "Auto Check", refrigerant check completed; versions.
-        // Indoor 0x20: on, cooling, 24 degrees, fan mid; model FCU, capacity 3.6 kW.
+        // Indoor 0x00: on, cooling, 24 degrees, fan mid; model FCU, capacity 3.6 kW.
         private static readonly byte[][] SampleFrames =
         {
-            Frame(0xC8, 0x20, 0x20, 10, 3, 1, 0),
-            Frame(0xC8, 0x20, 0x21, 13, 2, 6, 12, 11, 30),
-            Frame(0x20, 0xC8, 0x40, 1, 0x02, 24, 4),
-            Frame(0x20, 0xC8, 0x41, 51, 36, 36),
+            Frame(0xC8, 0x00, 0x20, 10, 3, 1, 0),
+            Frame(0xC8, 0x00, 0x21, 13, 2, 6, 12, 11, 30),
+            Frame(0x00, 0xC8, 0x40, 1, 0x02, 24, 4),
+            Frame(0x00, 0xC8, 0x41, 51, 36, 36),
         };
 
         private static List<string> CollectEntities(CommunicationService communication)
@@ -58,7 +58,7 @@ namespace TalbeNia.Tests
             Assert.Equal("13-02-06", outdoor.DataEntities["Outdoor_MicomVersion"].PresentData);
             Assert.Equal("12-11-30", outdoor.DataEntities["Outdoor_SubMicomVersion"].PresentData);
 
-            DeviceUnit indoor = ServiceManager.DeviceUnitService.GetDeviceUnit(0x20);
+            DeviceUnit indoor = ServiceManager.DeviceUnitService.GetDeviceUnit(0x00);
             Assert.Equal("IndoorUnit", indoor.DeviceType);
             Assert.Equal(0, indoor.UserAddress);
             Assert.Equal(1, indoor.DataEntities["CK0001"].NumericValue);
@@ -74,7 +74,7 @@ namespace TalbeNia.Tests
             Assert.Equal(DataEntityType.NUMERIC, indoor.DataEntities["406"].Type);
 
             Assert.Contains(displayed, d => d.SenderAddress == 0xC8 && d.ID == "Outdoor_MicomVersion");
-            Assert.Contains(displayed, d => d.SenderAddress == 0x20 && d.ID == "CK0003");
+            Assert.Contains(displayed, d => d.SenderAddress == 0x00 && d.ID == "CK0003");
             Assert.Equal("13-02-06", ServiceManager.DisplayService.GetGadgetEntity(new DisplayKEY(0xC8, "Outdoor_MicomVersion")).ToString());
         }
 
@@ -87,9 +87,9 @@ namespace TalbeNia.Tests
             List<PacketReceivedEventArgs> packets = new List<PacketReceivedEventArgs>();
             communication.PacketReceived += (sender, e) => packets.Add(e);
 
-            byte[] corrupt = Frame(0x20, 0xC8, 0x40, 1, 0x02, 24, 4);
+            byte[] corrupt = Frame(0x00, 0xC8, 0x40, 1, 0x02, 24, 4);
             corrupt[12] ^= 0x01;
-            byte[] good = Frame(0x21, 0xC8, 0x40, 0, 0x01, 20, 0);
+            byte[] good = Frame(0x01, 0xC8, 0x40, 0, 0x01, 20, 0);
             byte[] stream = new byte[corrupt.Length + good.Length + 1];
             stream[0] = 0x34;
             corrupt.CopyTo(stream, 1);
@@ -97,12 +97,12 @@ namespace TalbeNia.Tests
             communication.ReceiveBytes(stream, DateTime.Now);
 
             Assert.Single(packets);
-            Assert.Equal(0x21, packets[0].SenderAddress);
+            Assert.Equal(0x01, packets[0].SenderAddress);
             Assert.Equal(0xC8, packets[0].DestAddress);
             Assert.Equal(0x40, packets[0].Mode);
-            Assert.DoesNotContain(entities, e => e.StartsWith("32 "));
-            Assert.Contains("33 IndoorUnit 2050=1", entities);
-            Assert.False(ServiceManager.DeviceUnitService.HasDevice(0x20));
+            Assert.DoesNotContain(entities, e => e.StartsWith("0 "));
+            Assert.Contains("1 IndoorUnit 2050=1", entities);
+            Assert.False(ServiceManager.DeviceUnitService.HasDevice(0x00));
         }
 
         [Fact]
@@ -166,9 +166,9 @@ namespace TalbeNia.Tests
             ServiceManager.CommunicationService.Status = CommunicationStatus.Connected;
             ServiceManager.DeviceErrorHistoryService.RequestErrorCodeHistory();
             Assert.Equal(ReceivePacketType.ErrorcodeHistoryPacket, ServiceManager.CommunicationService.ReceivePacketType);
-            // Two records (unit 0x20, E101; unit 0xC8, E557), then the last frame with one more.
-            ServiceManager.CommunicationService.ReceiveBytes(Frame(0xC8, 0xD0, 0x65, 2, 0x20, 101, 0, 0xC8, 0x2D, 0x02), DateTime.Now);
-            ServiceManager.CommunicationService.ReceiveBytes(Frame(0xC8, 0xD0, 0x65, 0x81, 0x21, 0x2D, 0x02), DateTime.Now);
+            // Two records (unit 0x00, E101; unit 0xC8, E557), then the last frame with one more.
+            ServiceManager.CommunicationService.ReceiveBytes(Frame(0xC8, 0xD0, 0x65, 2, 0x00, 101, 0, 0xC8, 0x2D, 0x02), DateTime.Now);
+            ServiceManager.CommunicationService.ReceiveBytes(Frame(0xC8, 0xD0, 0x65, 0x81, 0x01, 0x2D, 0x02), DateTime.Now);
             Assert.Equal(ReceivePacketType.KeyOperationHistoryPacket, ServiceManager.CommunicationService.ReceivePacketType);
             ServiceManager.CommunicationService.ReceiveBytes(Frame(0xC8, 0xD0, 0x66, 0x83, 0x0D, 0x15, 0x99), DateTime.Now);
             Assert.Equal(ReceivePacketType.KeyResetHistoryPacket, ServiceManager.CommunicationService.ReceivePacketType);
@@ -176,7 +176,7 @@ namespace TalbeNia.Tests
 
             Assert.NotNull(histories);
             Assert.Equal(3, histories.Count);
-            Assert.Equal("20", histories[0].Address);
+            Assert.Equal("0", histories[0].Address);
             Assert.Equal("E101", histories[0].ErrorCode);
             Assert.Equal("E557", histories[1].ErrorCode);
             Assert.Equal("No Key", histories[2].KeyMode);

@@ -43,21 +43,21 @@ namespace TalbeNia.Tests
             Assert.Equal("-01", ((PairTableGadget)monitor[0]).DataSource.Rows[0][0]);
             Assert.Equal("Hot water set temp (" + Metric.ToString(MeasureType.Celsius) + ")", hydro.DataSource.Columns[3].ColumnName);
             Assert.Equal(Enumerable.Range(200, 8), outdoor.ValidDeviceAddressRange);
-            Assert.Equal(Enumerable.Range(32, 64), indoor.ValidDeviceAddressRange);
+            Assert.Equal(Enumerable.Range(0, 64), indoor.ValidDeviceAddressRange);
 
             // One row per unit, in the table of its range; the hydro table waits for AddHydroContent.
             _frames[0].AddContent(new DeviceUnit(201, 200, "OutdoorUnit"));
-            _frames[0].AddContent(new DeviceUnit(0x21, 32, "IndoorUnit"));
+            _frames[0].AddContent(new DeviceUnit(0x01, 0, "IndoorUnit"));
             Assert.Equal("02", outdoor.DataSource.Rows.Cast<System.Data.DataRow>().Single()[0]);
             Assert.Equal("01", indoor.DataSource.Rows.Cast<System.Data.DataRow>().Single()[0]);
             Assert.Equal(0, hydro.DataSource.Rows.Count);
-            _frames[0].AddHydroContent(new DeviceUnit(0x21, 32, "IndoorUnit"));
+            _frames[0].AddHydroContent(new DeviceUnit(0x01, 0, "IndoorUnit"));
             Assert.Equal(1, hydro.DataSource.Rows.Count);
 
             // A reserved word with ADDR is keyed by the row's address.
             GadgetEntity sent;
             Assert.True(outdoor.GetValueEntity(new DisplayKEY(201, "#COMM_SND_201"), out sent));
-            _frames[0].UpdateDataEntity(new DataEntity { ID = "406", SenderAddress = 0x21, Data = 5.6, Unit = MeasureType.kW });
+            _frames[0].UpdateDataEntity(new DataEntity { ID = "406", SenderAddress = 0x01, Data = 5.6, Unit = MeasureType.kW });
             Assert.Equal("5.6 kW", indoor.DataSource.Rows[0][2].ToString());
 
             // The image gadget loads its picture and places its factors on its single address.
@@ -73,7 +73,7 @@ namespace TalbeNia.Tests
             bool noMore;
 
             Assert.False(condition.Evaluate(Step(201, 0), out noMore));
-            Assert.False(condition.Evaluate(Step(0x20, 3), out noMore));
+            Assert.False(condition.Evaluate(Step(0x00, 3), out noMore));
             Assert.True(condition.Evaluate(Step(201, 3), out noMore));
             Assert.False(noMore);
 

@@ -69,7 +69,7 @@ namespace TalbeNia.Tests
                 Receive(Frame(0xC8, 0xD0, 0x60, 1), Frame(0xC8, 0xD0, 0x11));
                 Receive(RecordFrames(554, 0xC8, DvmSValueCount));
                 Receive(Frame(0xC8, 0xD0, 0x31));
-                Receive(RecordFrames(201, 0x20, DvmSValueCount));
+                Receive(RecordFrames(201, 0x00, DvmSValueCount));
                 Receive(Frame(0xC8, 0xD0, 0x60, 0));
 
                 Assert.Equal(new[] { DeviceErrorHistoryServiceState.DeviceResponded, DeviceErrorHistoryServiceState.DownloadFinished }, states.ToArray());

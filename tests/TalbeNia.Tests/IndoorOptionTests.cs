@@ -53,7 +53,7 @@ namespace TalbeNia.Tests
             IndoorOptionState next = IndoorOptionState.Initial;
             do
             {
-                byte[] frame = MainController.IndoorOptionFrame(0x21, request.Task, next, codes);
+                byte[] frame = MainController.IndoorOptionFrame(0x01, request.Task, next, codes);
                 request.Mode = (Mode)frame[3];
                 sent.Add(next);
 

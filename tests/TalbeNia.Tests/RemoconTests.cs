@@ -12,17 +12,17 @@ namespace TalbeNia.Tests
         {
             string[] frames =
             {
-                Hex(RemoconController.BuildControlFrame(0x20, Action.FanSpeed, "high", false)),
-                Hex(RemoconController.BuildControlFrame(0x21, Action.ACMode, "heat", true)),
-                Hex(RemoconController.BuildControlFrame(0x22, Action.Power, "off", false)),
+                Hex(RemoconController.BuildControlFrame(0x00, Action.FanSpeed, "high", false)),
+                Hex(RemoconController.BuildControlFrame(0x01, Action.ACMode, "heat", true)),
+                Hex(RemoconController.BuildControlFrame(0x02, Action.Power, "off", false)),
             };
 
             // D0 names the settings carried (0x10 the remote lock, with D5, is always there).
             Assert.Equal(new[]
             {
-                "32 D0 20 B0 14 00 A0 00 00 00 00 00 F4 34",   // fan speed high: D2 bits 5-7 = 5
-                "32 D0 21 B0 12 00 00 84 00 01 00 00 D6 34",   // heat: D3 = 0x80 | 4; locked
-                "32 D0 22 B0 11 00 00 00 00 00 00 00 53 34",   // power off: D1 = 0
+                "32 D0 00 B0 14 00 A0 00 00 00 00 00 D4 34",   // fan speed high: D2 bits 5-7 = 5
+                "32 D0 01 B0 12 00 00 84 00 01 00 00 F6 34",   // heat: D3 = 0x80 | 4; locked
+                "32 D0 02 B0 11 00 00 00 00 00 00 00 73 34",   // power off: D1 = 0
             }, frames);
         }
 

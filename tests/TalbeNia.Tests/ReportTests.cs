@@ -52,7 +52,7 @@ namespace TalbeNia.Tests
             }
 
             // Outdoor 0xC8: 10 HP, cooling; auto check: all components OK, mode cool.
-            foreach (byte[] frame in new[] { Frame(0xC8, 0x20, 0x20, 10, 3, 1, 0), Frame(0xC8, 0x20, 0x23, 0, 0, 1, 2, 20, 50, 60, 0) })
+            foreach (byte[] frame in new[] { Frame(0xC8, 0x00, 0x20, 10, 3, 1, 0), Frame(0xC8, 0x00, 0x23, 0, 0, 1, 2, 20, 50, 60, 0) })
             {
                 ServiceManager.CommunicationService.ReceiveBytes(frame, DateTime.Now);
             }

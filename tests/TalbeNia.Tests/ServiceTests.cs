@@ -31,10 +31,10 @@ namespace TalbeNia.Tests
         public void ExcelRecordServiceWritesOneSheetPerDeviceThatNpoiReadsBack()
         {
             StartServices();
-            // Outdoor 0xC8: 10 HP; versions. Indoor 0x20: on, cooling, 24 degrees.
-            Receive(Frame(0xC8, 0x20, 0x20, 10, 3, 1, 0),
-                    Frame(0xC8, 0x20, 0x21, 13, 2, 6, 12, 11, 30),
-                    Frame(0x20, 0xC8, 0x40, 1, 0x02, 24, 4));
+            // Outdoor 0xC8: 10 HP; versions. Indoor 0x00: on, cooling, 24 degrees.
+            Receive(Frame(0xC8, 0x00, 0x20, 10, 3, 1, 0),
+                    Frame(0xC8, 0x00, 0x21, 13, 2, 6, 12, 11, 30),
+                    Frame(0x00, 0xC8, 0x40, 1, 0x02, 24, 4));
             string folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
             Directory.CreateDirectory(folder);
 
@@ -83,18 +83,18 @@ namespace TalbeNia.Tests
             ServiceManager.DisplayService.DataEntityUpdated += onDisplay;
             try
             {
-                // Indoor 0x20: 3.6 kW; indoor 0x21: 5.0 kW.
-                Receive(Frame(0x20, 0xC8, 0x41, 51, 36, 36), Frame(0x21, 0xC8, 0x41, 51, 50, 50));
+                // Indoor 0x00: 3.6 kW; indoor 0x01: 5.0 kW.
+                Receive(Frame(0x00, 0xC8, 0x41, 51, 36, 36), Frame(0x01, 0xC8, 0x41, 51, 50, 50));
             }
             finally
             {
                 ServiceManager.DisplayService.DataEntityUpdated -= onDisplay;
             }
 
-            Assert.Contains(displayed, d => d.ID == "406" && d.SenderAddress == 0x21);
+            Assert.Contains(displayed, d => d.ID == "406" && d.SenderAddress == 0x01);
             Assert.Equal(8.6, (double)displayed.FindLast(d => d.ID == "#SUM_406").Data, 6);
             Assert.Equal(8.6, double.Parse(ServiceManager.ReportDataService.GetOptionData("#SUM_406")), 6);
-            Assert.Equal("5", ServiceManager.DisplayService.GetGadgetEntity(new DisplayKEY(0x21, "406")).Value.ToString());
+            Assert.Equal("5", ServiceManager.DisplayService.GetGadgetEntity(new DisplayKEY(0x01, "406")).Value.ToString());
         }
 
         [Fact]
@@ -104,7 +104,7 @@ namespace TalbeNia.Tests
             DataEntity halfDegree = new DataEntity { ID = "CK0003", Data = 25.5, Unit = MeasureType.Celsius };
             DataEntity power = new DataEntity { ID = "406", Data = 3.6, Unit = MeasureType.kW };
 
-            GadgetEntity fahrenheit = new GadgetEntity(new DisplayKEY(0x20, "CK0003"), new Metric { Temperature = MeasureType.Fahrenheit }, true);
+            GadgetEntity fahrenheit = new GadgetEntity(new DisplayKEY(0x00, "CK0003"), new Metric { Temperature = MeasureType.Fahrenheit }, true);
             fahrenheit.HoldingDataEntity = celsius;
             Assert.Equal("77℉", fahrenheit.ToString());
             Assert.Equal(77.0, fahrenheit.Value);
@@ -113,7 +113,7 @@ namespace TalbeNia.Tests
             fahrenheit.HoldingDataEntity = power;
             Assert.Equal("3.6 kW", fahrenheit.ToString());
 
-            GadgetEntity metric = new GadgetEntity(new DisplayKEY(0x20, "CK0003"), new Metric(), true);
+            GadgetEntity metric = new GadgetEntity(new DisplayKEY(0x00, "CK0003"), new Metric(), true);
             metric.HoldingDataEntity = celsius;
             Assert.Equal("25℃", metric.ToString());
         }
@@ -136,8 +136,8 @@ namespace TalbeNia.Tests
                     Receive(Frame(0xC8, 0xD0, 0x60, 1), Frame(0xC8, 0xD0, 0x11));
                     for (int i = 0; i < records; i++)
                     {
-                        // Record i: error E557 from unit 0x20.
-                        Receive(HistoryTests.RecordFrames(557, 0x20, HistoryTests.DvmSValueCount));
+                        // Record i: error E557 from unit 0x00.
+                        Receive(HistoryTests.RecordFrames(557, 0x00, HistoryTests.DvmSValueCount));
                     }
                     Receive(Frame(0xC8, 0xD0, 0x60, 0));
 

@@ -58,7 +58,7 @@ namespace TalbeNia.Tests
         [Fact]
         public void LoadedTrendsReplaceTheShownOnesAndAreSavedAgainAsTheyWere()
         {
-            SaveLayout(new[] { new DisplayKEY(200, "#COMM_SND_ADDR"), new DisplayKEY(32, "406") }, new DisplayKEY[0], new[] { new DisplayKEY(34, "HotWaterSetTemp") });
+            SaveLayout(new[] { new DisplayKEY(200, "#COMM_SND_ADDR"), new DisplayKEY(0, "406") }, new DisplayKEY[0], new[] { new DisplayKEY(2, "HotWaterSetTemp") });
 
             _controller.Deserialize(_layout);
             _controller.Deserialize(_layout);
@@ -66,7 +66,7 @@ namespace TalbeNia.Tests
             Assert.Equal(new[] { 1, 2, 3 }, views.Select(v => v.Number));
 
             // No unit has sent yet: every key waits in its view, and is saved again.
-            Assert.Equal(new[] { "#COMM_SND_200", "32_406" }, views[0].KeysOfNotGeneratedGadgetEntity.Select(k => k.ToString()));
+            Assert.Equal(new[] { "#COMM_SND_200", "0_406" }, views[0].KeysOfNotGeneratedGadgetEntity.Select(k => k.ToString()));
             string saved = File.ReadAllText(_layout);
             _controller.Serialize(_layout);
             Assert.Equal(saved, File.ReadAllText(_layout));
@@ -75,12 +75,12 @@ namespace TalbeNia.Tests
         [Fact]
         public void AWaitedEntityGoesToItsViewOnlyAndTheGalleryDeletesIt()
         {
-            SaveLayout(new[] { new DisplayKEY(32, "406") }, new[] { new DisplayKEY(33, "406") });
+            SaveLayout(new[] { new DisplayKEY(0, "406") }, new[] { new DisplayKEY(1, "406") });
             _controller.Deserialize(_layout);
             List<ITrendView> views = ShownViews();
 
             // The second view, made last, is the selected one.
-            GadgetEntity entity = new GadgetEntity(new DisplayKEY(32, "406"), new Metric(), false);
+            GadgetEntity entity = new GadgetEntity(new DisplayKEY(0, "406"), new Metric(), false);
             ServiceManager.DisplayService.OnGagetValueEntityAdded(entity);
             Assert.Equal(new[] { entity }, views[0].GadgetEntities);
             Assert.Empty(views[0].KeysOfNotGeneratedGadgetEntity);
