@@ -658,6 +658,12 @@ namespace TalbeNia.Service
                     // Close() closed the port under the read.
                     break;
                 }
+                if (count == 0)
+                {
+                    // The line is gone (its adapter pulled): the link ends as on a disconnect.
+                    if (_context != null) _context.Post(delegate { if (_serialPort == serialPort) ServiceManager.EndProject(); }, null);
+                    break;
+                }
 
                 byte[] data = new byte[count];
                 Array.Copy(buffer, data, count);

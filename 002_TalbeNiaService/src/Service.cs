@@ -172,9 +172,13 @@ namespace TalbeNia.Service
                 if (_conditions[i].Evaluate(thisData, out toBeRemove))
                 {
                     GadgetBase newGadget = _conditions[i].Gadget;
-                    // The gadget's entities are not announced here; only entities it adds later
-                    // reach GadgetEntityAdded through the handler.
                     newGadget.ParentFrame.ChildGadgets.Add(newGadget);
+                    // Entities the gadget already holds are announced now, as for the gadgets
+                    // shown at start.
+                    foreach (GadgetEntity entity in newGadget.GadgetEntities)
+                    {
+                        newGadget_GadgetEntityAdded(this, new GagetEntityEventArgs(entity));
+                    }
                     newGadget.GadgetValueEntityAdded += new EventHandler<GagetEntityEventArgs>(newGadget_GadgetEntityAdded);
                     if (toBeRemove)
                         _conditions.RemoveAt(i);

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Windows.Forms;
 
@@ -201,12 +202,20 @@ namespace TalbeNia.Controller
             write.Click += delegate
             {
                 if (units.SelectedItem == null) return;
+                // What the fields show: a number field takes in typed text only when it is left.
+                int typedCode = HexField(dbCode);
+                int typedValue = HexField(value);
+                if (typedCode < 0 || typedValue < 0)
+                {
+                    MessageBox.Show(dialog, Localizer.GetInstance()["Trend_InputOnlyNumber"], dialog.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                    return;
+                }
                 address = Convert.ToInt32((string)units.SelectedItem, 16);
-                code = (int)dbCode.Value;
+                code = typedCode;
                 write.Enabled = false;
                 ServiceManager.CommunicationService.PacketReceived += onAnswer;
                 timeout.Start();
-                ServiceManager.CommunicationService.Send(EepromWriteFrame(address, code, (int)value.Value));
+                ServiceManager.CommunicationService.Send(EepromWriteFrame(address, code, typedValue));
             };
 
             dialog.ShowDialog(_mainFrame);
@@ -214,6 +223,16 @@ namespace TalbeNia.Controller
             ServiceManager.CommunicationService.PacketReceived -= onAnswer;
             timeout.Dispose();
             dialog.Dispose();
+        }
+
+        /// <summary>
+        /// The hex number the field shows, or -1 when it shows none within its range.
+        /// </summary>
+        private static int HexField(NumericUpDown field)
+        {
+            int number;
+            if (!int.TryParse(field.Text.Trim(), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out number) || number > field.Maximum) return -1;
+            return number;
         }
 
         /// <summary>

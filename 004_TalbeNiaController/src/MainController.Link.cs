@@ -56,13 +56,24 @@ namespace TalbeNia.Controller
         }
 
         /// <summary>
-        /// Closes the port; a running backup stops with it.
+        /// Closes the port; a running backup stops with it. The tools follow the link's Closed.
         /// </summary>
         private void Disconnect()
         {
             ServiceManager.EndProject();
-            _ribbonController.FeedBackDisconnected();
-            _ribbonController.FeedBackCanSendCommand(ServiceManager.CommunicationService.CanSendCommand);
+        }
+
+        /// <summary>
+        /// Whatever closed the link, Disconnect or a line that ended by itself, the tools are put
+        /// back as they are with no link.
+        /// </summary>
+        private void CommunicationService_Closed(object sender, EventArgs e)
+        {
+            RunOnUiThread(() =>
+            {
+                _ribbonController.FeedBackDisconnected();
+                _ribbonController.FeedBackCanSendCommand(ServiceManager.CommunicationService.CanSendCommand);
+            });
         }
 
         /// <summary>

@@ -1,5 +1,6 @@
 using System;
 using System.Drawing;
+using System.Linq;
 using System.Windows.Forms;
 
 using Infragistics.Win.UltraWinGrid;
@@ -21,26 +22,30 @@ namespace TalbeNia.Controller
         private TestRunResultGrid _autoStartUpResultGrid;
 
         /// <summary>
-        /// Shows the one wizard, owned by the main window (closing only hides it), from its first
-        /// page. It works on the report data service's tables, which InstallReport reads too.
+        /// Makes the one wizard, owned by the main window (closing only hides it), at the latest
+        /// when a link or replay starts: it gives each outdoor unit's row its Model as the row
+        /// comes, so it must exist before the first unit. It works on the report data service's
+        /// tables, which InstallReport reads too.
+        /// </summary>
+        private void CreateReportWizard()
+        {
+            if (_reportWizardDialog != null) return;
+            _reportWizardDialog = new ReportWizardDialog(ServiceManager.ReportDataService.ReportDataSet, ServiceManager.CurrentProject.IsTestRunSupport);
+            _reportWizardDialog.Owner = _mainFrame;
+            _reportWizardDialog.ReportButtonPressed += ReportWizardDialog_ReportButtonPressed;
+            _reportWizardDialog.VisibleChanged += (sender, e) =>
+            {
+                if (!_reportWizardDialog.Visible) _ribbonController.FeedBackReportWizardClosed();
+            };
+        }
+
+        /// <summary>
+        /// Shows the wizard from its first page.
         /// </summary>
         private void ShowReportWizard()
         {
-            bool isTestRunSupport = ServiceManager.CurrentProject.IsTestRunSupport;
-            if (_reportWizardDialog == null)
-            {
-                _reportWizardDialog = new ReportWizardDialog(ServiceManager.ReportDataService.ReportDataSet, isTestRunSupport);
-                _reportWizardDialog.Owner = _mainFrame;
-                _reportWizardDialog.ReportButtonPressed += ReportWizardDialog_ReportButtonPressed;
-                _reportWizardDialog.VisibleChanged += (sender, e) =>
-                {
-                    if (!_reportWizardDialog.Visible) _ribbonController.FeedBackReportWizardClosed();
-                };
-            }
-            else
-            {
-                _reportWizardDialog.Initialize(isTestRunSupport);
-            }
+            CreateReportWizard();
+            _reportWizardDialog.Initialize(ServiceManager.CurrentProject.IsTestRunSupport);
             // The rows to show depend on the units and results present now.
             _reportWizardDialog._uiTestRunResultGrid.AdjustRowDisplay();
             _ribbonController.FeedBackReportWizardOpened();
@@ -65,7 +70,17 @@ namespace TalbeNia.Controller
             report.AddPageBreak();
             dialog._displayStage = ReportWizardDisplayStage.DeviceDisplay;
             dialog.DisplayStageUI();
-            report.AddBitmapPanel(Picture(dialog._uiInstallInfoPanel), false, LocalText.GetInstance().GetAppText("DlgInstallReport_Device"));
+            // The outdoor grid above the indoor grid, each whole.
+            Bitmap outdoor = Picture(dialog._uiOutdoorInfoGrid);
+            Bitmap indoor = Picture(dialog._uiIndoorInfoGrid);
+            Bitmap devices = new Bitmap(Math.Max(outdoor.Width, indoor.Width), outdoor.Height + dialog._uiIndoorInfoGrid.Top - dialog._uiOutdoorInfoGrid.Bottom + indoor.Height);
+            using (Graphics graphics = Graphics.FromImage(devices))
+            {
+                graphics.Clear(dialog._uiInstallInfoPanel.BackColor);
+                graphics.DrawImage(outdoor, 0, 0);
+                graphics.DrawImage(indoor, 0, devices.Height - indoor.Height);
+            }
+            report.AddBitmapPanel(devices, false, LocalText.GetInstance().GetAppText("DlgInstallReport_Device"));
 
             if (ServiceManager.CurrentProject.IsTestRunSupport)
             {
@@ -81,10 +96,36 @@ namespace TalbeNia.Controller
             report.Dispose();
         }
 
-        private static Bitmap Picture(Control control)
+        /// <summary>
+        /// The grid whole: for the picture its columns take the width of their texts, and it is
+        /// made as large as its columns and rows, with no scroll bars, from its first column.
+        /// </summary>
+        private static Bitmap Picture(UltraGrid grid)
         {
-            Bitmap bitmap = new Bitmap(control.Width, control.Height);
-            DrawWithChildren(control, bitmap, Point.Empty);
+            Size size = new Size(grid.RowHeadersVisible ? grid.RowHeadersWidth : 0, grid.ColumnHeadersVisible ? grid.ColumnHeadersHeight : 0);
+            foreach (UltraGridColumn column in grid.DisplayLayout.Bands[0].Columns)
+            {
+                column.PerformAutoResize(PerformAutoSizeType.VisibleRows);
+                column.Width = Math.Max(column.Width, column.MinWidth);
+                if (!column.Hidden) size.Width += column.Width;
+            }
+            foreach (DataGridViewRow row in ((DataGridView)grid).Rows)
+            {
+                if (row.Visible) size.Height += row.Height;
+            }
+            Size shownSize = grid.Size;
+            ScrollBars shownScrollBars = grid.ScrollBars;
+            grid.ScrollBars = ScrollBars.None;
+            // Mono's grid scrolls to its scroll bars' places whenever it is resized.
+            foreach (ScrollBar scrollBar in grid.Controls.OfType<ScrollBar>())
+            {
+                scrollBar.Value = 0;
+            }
+            grid.Size = size + new Size(3, 3);
+            Bitmap bitmap = new Bitmap(grid.Width, grid.Height);
+            DrawWithChildren(grid, bitmap, Point.Empty);
+            grid.ScrollBars = shownScrollBars;
+            grid.Size = shownSize;
             return bitmap;
         }
 

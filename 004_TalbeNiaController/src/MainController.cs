@@ -1,11 +1,13 @@
 using System;
 using System.ComponentModel;
+using System.Data;
 using System.Diagnostics;
 using System.IO;
 using System.Threading;
 using System.Windows.Forms;
 
 using TalbeNia.Shared;
+using TalbeNia.Shared.Gadget;
 using TalbeNia.Service;
 using TalbeNia.View;
 
@@ -39,6 +41,7 @@ namespace TalbeNia.Controller
 
             _ribbonController = new RibbonController(_mainFrame._uiRibbonManager, _mainFrame);
             _ribbonController.UIStateChanged += RibbonController_UIStateChanged;
+            ServiceManager.CommunicationService.Closed += CommunicationService_Closed;
             _mainFrame.FormClosed += (sender, e) =>
             {
                 // Ends a recording first, so that its trend workbook is written.
@@ -47,6 +50,10 @@ namespace TalbeNia.Controller
                 SystemLogger.Stop();
             };
             InitializeTrend();
+            ServiceManager.ServiceStateChanged += (sender, e) =>
+            {
+                if (e.State == ServiceState.Run) RunOnUiThread(CreateReportWizard);
+            };
 
             // Through the ribbon, so that the project menu shows the project as checked.
             _ribbonController.SelectedProject = ServiceManager.ConfigService.GetProjectFromRecentlySaved();
@@ -165,21 +172,37 @@ namespace TalbeNia.Controller
 
         /// <summary>
         /// Saves the settings on OK. New units are shown at once: the live values take them on
-        /// their next update, and while no link is open the frames are built again, so that the
-        /// column titles show them too.
+        /// their next update, and the column titles are given them too. While no link is open the
+        /// frames are built again; with a link the gadgets and their values stay, and only their
+        /// titles change.
         /// </summary>
         private void ShowOptions()
         {
             string oldMetric = ServiceManager.ConfigService.CurrentMetric.Serialize();
+            string oldUnit = " (" + Metric.ToString(ServiceManager.ConfigService.CurrentMetric.Temperature) + ")";
             OptionDialog dialog = new OptionDialog();
             if (dialog.ShowDialog(_mainFrame) != DialogResult.OK) return;
 
-            if (ServiceManager.ConfigService.CurrentMetric.Serialize() != oldMetric &&
-                ServiceManager.CurrentProject != null &&
-                ServiceManager.CommunicationService.Status == CommunicationStatus.Disconnected)
+            if (ServiceManager.ConfigService.CurrentMetric.Serialize() == oldMetric || ServiceManager.CurrentProject == null) return;
+            if (ServiceManager.CommunicationService.Status == CommunicationStatus.Disconnected)
             {
                 ServiceManager.DisplayService.Start(ServiceManager.CurrentProject.DisplayRulePath);
+                return;
             }
+            // The titles the display rule gave the unit (ShowMetric) take the new one.
+            string newUnit = " (" + Metric.ToString(ServiceManager.ConfigService.CurrentMetric.Temperature) + ")";
+            foreach (GadgetFrame frame in ServiceManager.DisplayService.Frames)
+            {
+                foreach (GadgetBase gadget in frame.ChildGadgets)
+                {
+                    if (!(gadget is TableGadgetBase)) continue;
+                    foreach (DataColumn column in ((TableGadgetBase)gadget).DataSource.Columns)
+                    {
+                        column.ColumnName = column.ColumnName.Replace(oldUnit, newUnit);
+                    }
+                }
+            }
+            ShowFrames();
         }
 
         /// <summary>

@@ -407,6 +407,8 @@ namespace TalbeNia.Controller
 
         void _uiDeleteItemButton_ToolClick(object sender, ToolClickEventArgs e)
         {
+            // With no item picked there is nothing to delete.
+            if (_uiSelectedItemsGallery.SelectedItem == null) return;
             // Placeholder items have a string tag, so entity is null for them and only the gallery
             // item is removed.
             GadgetEntity entity = _uiSelectedItemsGallery.SelectedItem.Tag as GadgetEntity;

@@ -96,15 +96,33 @@ namespace Infragistics.Win.UltraWinDock
         public event ControlPaneEventHandler PaneActivate;
 
         /// <summary>
+        /// The panes in the order they were last activated, the active one last.
+        /// </summary>
+        private List<DockableControlPane> _activated = new List<DockableControlPane>();
+
+        /// <summary>
         /// Shows the pane's caption as the active one and raises PaneActivate.
         /// </summary>
         internal void ActivatePane(DockableControlPane pane)
         {
+            _activated.Remove(pane);
+            _activated.Add(pane);
             foreach (DockableControlPane other in ControlPanes)
             {
                 other.CaptionBar.BackColor = other == pane ? SystemColors.ActiveCaption : SystemColors.InactiveCaption;
             }
             if (PaneActivate != null) PaneActivate(this, new ControlPaneEventArgs(pane));
+        }
+
+        /// <summary>
+        /// Forgets a closed pane; when it was the active one, the pane active before it is
+        /// activated, as a docking manager does.
+        /// </summary>
+        internal void PaneClosed(DockableControlPane pane)
+        {
+            bool wasActive = _activated.Count > 0 && _activated[_activated.Count - 1] == pane;
+            _activated.Remove(pane);
+            if (wasActive && _activated.Count > 0) ActivatePane(_activated[_activated.Count - 1]);
         }
     }
 
@@ -440,8 +458,10 @@ namespace Infragistics.Win.UltraWinDock
         {
             DockAreaPane area = Area;
             if (area == null) return;
+            UltraDockManager manager = area.Manager;
             area.Panes.Remove(this);
-            if (area.Panes.Count == 0 && area.Manager != null) area.Manager.DockAreas.Remove(area);
+            if (area.Panes.Count == 0 && manager != null) manager.DockAreas.Remove(area);
+            if (manager != null) manager.PaneClosed(this);
         }
     }
 }

@@ -3,8 +3,11 @@ using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Threading;
+using System.Windows.Forms;
 using Microsoft.Win32;
+using TalbeNia.Service;
 using TalbeNia.Shared;
+using TalbeNia.View;
 using Xunit;
 
 namespace TalbeNia.Tests
@@ -67,6 +70,28 @@ namespace TalbeNia.Tests
             {
                 if (saved != null) ConfigurationRegistry.SetRegionValue(saved);
                 else Registry.CurrentUser.OpenSubKey(ConfigurationRegistry.regRootName + @"\" + ConfigurationRegistry.regLocale, true).DeleteValue("Region");
+            }
+        }
+
+        [Fact]
+        public void OptionsKeepTheRecordFolderWhenItsFieldIsEmptied()
+        {
+            Line.StartServices();
+            string folder = ServiceManager.ConfigService.GetRecordFolderPath();
+            try
+            {
+                using (OptionDialog dialog = new OptionDialog())
+                {
+                    dialog.Show();
+                    dialog.Controls.OfType<TableLayoutPanel>().Single().Controls.OfType<FlowLayoutPanel>().Single().Controls.OfType<TextBox>().Single().Text = "";
+                    ((Button)dialog.AcceptButton).PerformClick();
+                    Assert.Equal(DialogResult.OK, dialog.DialogResult);
+                }
+                Assert.Equal(folder, ServiceManager.ConfigService.GetRecordFolderPath());
+            }
+            finally
+            {
+                ServiceManager.ConfigService.SetRecordFolderPath(folder);
             }
         }
 

@@ -98,6 +98,25 @@ namespace TalbeNia.Tests
         }
 
         [Fact]
+        public void AGadgetMadeByItsCreateConditionAnnouncesItsEntities()
+        {
+            StartServices();
+            List<string> added = new List<string>();
+            EventHandler<GagetEntityEventArgs> onAdded = (sender, e) => added.Add(e.Value.ProtocolID.ToString());
+            ServiceManager.DisplayService.GadgetEntityAdded += onAdded;
+            try
+            {
+                // Outdoor 0xCF at refrigerant detection step 2: its "Step (of 8)" gadget is made.
+                ServiceManager.DisplayService.UpdateDataEntity(new DataEntity { ID = "RefrigerantProcess", SenderAddress = 0xCF, Data = 2 });
+            }
+            finally
+            {
+                ServiceManager.DisplayService.GadgetEntityAdded -= onAdded;
+            }
+            Assert.Contains("207_RefrigerantProcess", added);
+        }
+
+        [Fact]
         public void GadgetEntityShowsATemperatureConvertedToTheUsersUnit()
         {
             DataEntity celsius = new DataEntity { ID = "CK0003", Data = 25, Unit = MeasureType.Celsius };

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using Infragistics.Win.UltraWinDock;
 using Infragistics.Win.UltraWinToolbars;
@@ -40,8 +41,17 @@ namespace TalbeNia.Tests
         }
 
         /// <summary>
-        /// Saves views holding these keys, as the program saves its trends.
+        /// The ribbon's tool shown with this text.
         /// </summary>
+        private ToolStripItem Tool(string text)
+        {
+            return _frame.Controls.OfType<TabControl>().Single().TabPages.Cast<TabPage>()
+                .SelectMany(page => page.Controls.OfType<ToolStrip>()).SelectMany(strip => strip.Items.Cast<ToolStripItem>())
+                .Single(item => item.Text == text);
+        }
+
+        /// <summary>
+        /// Saves views holding these keys, as the program saves its trends.
         private void SaveLayout(params DisplayKEY[][] views)
         {
             SortedList<int, ITrendView> list = new SortedList<int, ITrendView>();
@@ -90,12 +100,29 @@ namespace TalbeNia.Tests
             _frame._ultraDockManager.ControlPanes.First().Activate();
             PopupGalleryTool gallery = (PopupGalleryTool)_frame._uiRibbonManager.Tools["TrendSelectedItems"];
             gallery.SelectedItem = gallery.Items.Single(item => item.Tag == entity);
-            ToolStripItem delete = _frame.Controls.OfType<TabControl>().Single().TabPages.Cast<TabPage>()
-                .SelectMany(page => page.Controls.OfType<ToolStrip>()).SelectMany(strip => strip.Items.Cast<ToolStripItem>())
-                .Single(item => item.Text == "Delete Item");
-            delete.PerformClick();
+            Tool("Delete Item").PerformClick();
             Assert.Empty(views[0].GadgetEntities);
             Assert.Empty(gallery.Items);
+        }
+
+        [Fact]
+        public void DeleteWithNothingPickedDoesNothingAndValuesGoToAPaneStillOpen()
+        {
+            // No pane yet, nothing picked: nothing to delete.
+            Tool("Delete Item").PerformClick();
+
+            Tool("New Trend").PerformClick();
+            Tool("New Trend").PerformClick();
+            DockableControlPane active = _frame._ultraDockManager.ControlPanes.Last();
+            Label close = ((Control)active.Control).Parent.Controls.OfType<Panel>().SelectMany(bar => bar.Controls.OfType<Label>()).Single(l => l.Text == "X");
+            typeof(Control).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(close, new object[] { EventArgs.Empty });
+            ITrendView open = Assert.Single(ShownViews());
+
+            GadgetEntity entity = new GadgetEntity(new DisplayKEY(0, "406"), new Metric(), false);
+            ServiceManager.DisplayService.OnGagetValueEntityAdded(entity);
+            Tool(LocalText.GetInstance().GetAppText("MenuGraph_Graph_Add")).PerformClick();
+            entity.Selected = true;
+            Assert.Equal(new[] { entity }, open.GadgetEntities);
         }
     }
 }

@@ -137,7 +137,8 @@ namespace TalbeNia.View
         private void Save()
         {
             ConfigurationService config = ServiceManager.ConfigService;
-            config.SetRecordFolderPath(_recordFolderBox.Text);
+            // An empty field keeps the folder, as a number field keeps its number.
+            if (_recordFolderBox.Text.Trim().Length > 0) config.SetRecordFolderPath(_recordFolderBox.Text);
             config.SetExcelRecordInterval((int)_excelIntervalBox.Value);
             config.SetRecordFolderSize((int)_recordFolderSizeBox.Value);
             config.SetAutoRecordEnable(_autoRecordBox.Checked);

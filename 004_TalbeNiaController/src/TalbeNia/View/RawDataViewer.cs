@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Drawing;
 using System.Text;
 using System.Windows.Forms;
@@ -18,9 +19,20 @@ namespace TalbeNia.View
 
         private ListBox _uiFrameList;
 
+        /// <summary>
+        /// The lines of the frames come in batches, a few times a second, so that the list keeps up
+        /// with the line.
+        /// </summary>
+        private List<string> _pendingLines = new List<string>();
+        private Timer _addTimer = new Timer();
+
         public RawDataViewer()
         {
             InitializeComponent();
+            _addTimer.Interval = 250;
+            _addTimer.Tick += (sender, e) => AddPendingLines();
+            _addTimer.Start();
+            this.FormClosed += (sender, e) => _addTimer.Dispose();
         }
 
         public void AddFrame(DateTime time, bool isSent, byte[] frame)
@@ -31,10 +43,17 @@ namespace TalbeNia.View
             {
                 line.Append(' ').Append(value.ToString("X2"));
             }
+            _pendingLines.Add(line.ToString());
+        }
+
+        private void AddPendingLines()
+        {
+            if (_pendingLines.Count == 0) return;
 
             _uiFrameList.BeginUpdate();
-            _uiFrameList.Items.Add(line.ToString());
-            if (_uiFrameList.Items.Count > MaxLines)
+            _uiFrameList.Items.AddRange(_pendingLines.ToArray());
+            _pendingLines.Clear();
+            while (_uiFrameList.Items.Count > MaxLines)
             {
                 _uiFrameList.Items.RemoveAt(0);
             }
