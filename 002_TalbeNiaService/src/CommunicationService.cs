@@ -23,9 +23,9 @@ namespace TalbeNia.Service
     public class CommunicationService
     {
         /// <summary>
-        /// The tool's own address; frames sent to it answer its requests.
+        /// The tool's own address: the sender of its frames; frames sent to it answer its requests.
         /// </summary>
-        private const byte ToolAddress = 0xD0;
+        public const byte ToolAddress = 0xD0;
         private const byte OutdoorAddress = 0xC8;
         private const int DataStart = 4;
 
@@ -212,32 +212,32 @@ namespace TalbeNia.Service
 
         public void SendEepromErrorHistoryRequestPacket(bool isReportWizard)
         {
-            Send(BuildRequest(CommandEepromHistory, (byte)(isReportWizard ? 1 : 0)));
+            Send(BuildFrame(ToolAddress, OutdoorAddress, CommandEepromHistory, (byte)(isReportWizard ? 1 : 0)));
         }
 
         public void SendRefrigerantResultRequestPacket()
         {
-            Send(BuildRequest(CommandRefrigerantResult, 0));
+            Send(BuildFrame(ToolAddress, OutdoorAddress, CommandRefrigerantResult));
         }
 
         public void SendErrorCodeHistory()
         {
             _historyData.Clear();
             _receivePacketType = ReceivePacketType.ErrorcodeHistoryPacket;
-            Send(BuildRequest(CommandErrorCodeHistory, 0));
+            Send(BuildFrame(ToolAddress, OutdoorAddress, CommandErrorCodeHistory));
         }
 
         public void SendKeyOperationHistory()
         {
             _historyData.Clear();
             _receivePacketType = ReceivePacketType.KeyOperationHistoryPacket;
-            Send(BuildRequest(CommandKeyOperationHistory, 0));
+            Send(BuildFrame(ToolAddress, OutdoorAddress, CommandKeyOperationHistory));
         }
 
         public void SendKeyResetHistory()
         {
             _receivePacketType = ReceivePacketType.KeyResetHistoryPacket;
-            Send(BuildRequest(CommandKeyResetHistory, 0));
+            Send(BuildFrame(ToolAddress, OutdoorAddress, CommandKeyResetHistory));
         }
 
         /// <summary>
@@ -709,14 +709,18 @@ namespace TalbeNia.Service
             }
         }
 
-        private static byte[] BuildRequest(byte command, byte data0)
+        /// <summary>
+        /// The frame of the line: start mark, sender, receiver, command, the data bytes (eight at
+        /// most, the rest 0), the check byte and the end mark.
+        /// </summary>
+        public static byte[] BuildFrame(byte sender, byte receiver, byte command, params byte[] data)
         {
             byte[] frame = new byte[PacketDefinition.PACKETLENGTH];
             frame[0] = PacketDefinition.STARTMARK;
-            frame[1] = ToolAddress;
-            frame[2] = OutdoorAddress;
+            frame[1] = sender;
+            frame[2] = receiver;
             frame[3] = command;
-            frame[DataStart] = data0;
+            Array.Copy(data, 0, frame, DataStart, data.Length);
             frame[PacketDefinition.PACKETLENGTH - 2] = CheckByte(frame);
             frame[PacketDefinition.PACKETLENGTH - 1] = PacketDefinition.ENDMARK;
             return frame;

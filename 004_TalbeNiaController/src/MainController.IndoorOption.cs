@@ -20,7 +20,6 @@ namespace TalbeNia.Controller
         /// Hex digits of an option code: 12 for the general part and 12 for the extended part.
         /// </summary>
         internal const int IndoorOptionCodeLength = 24;
-        private const byte IndoorOptionToolAddress = 0xD0;
 
         private IndoorOptionDialog _indoorOptionDialog;
         private IndoorOptionPacketStateMachine _indoorOptionMachine = new IndoorOptionPacketStateMachine();
@@ -106,7 +105,7 @@ namespace TalbeNia.Controller
         private void CommunicationService_IndoorOptionPacketReceived(object sender, PacketReceivedEventArgs e)
         {
             IndoorOptionRequest request = _indoorOptionMachine.Request;
-            if (request == null || e.DestAddress != IndoorOptionToolAddress || e.SenderAddress != _indoorOptionUnit.Address) return;
+            if (request == null || e.DestAddress != CommunicationService.ToolAddress || e.SenderAddress != _indoorOptionUnit.Address) return;
 
             if (e.Mode == (byte)Mode.RespondCompleteDownload)
             {
@@ -220,24 +219,15 @@ namespace TalbeNia.Controller
                 case IndoorOptionState.WriteInstallExtend: mode = Mode.SendExtend; group = IndoorOptionType.Installation; break;
             }
 
-            byte[] frame = new byte[PacketDefinition.PACKETLENGTH];
-            frame[0] = PacketDefinition.STARTMARK;
-            frame[1] = IndoorOptionToolAddress;
-            frame[2] = (byte)address;
-            frame[3] = (byte)mode;
-            frame[4] = (byte)task;
-            frame[5] = (byte)group;
+            byte[] data = new byte[8];
+            data[0] = (byte)task;
+            data[1] = (byte)group;
             if (task == IndoorOptionTask.Write && group != IndoorOptionType.None)
             {
                 byte[] part = mode == Mode.SendGeneral ? codes[group].GeneralData : codes[group].ExtendData;
-                Array.Copy(part, 0, frame, 6, part.Length);
+                Array.Copy(part, 0, data, 2, part.Length);
             }
-            for (int i = 1; i <= 11; i++)
-            {
-                frame[12] ^= frame[i];
-            }
-            frame[13] = PacketDefinition.ENDMARK;
-            return frame;
+            return CommunicationService.BuildFrame(CommunicationService.ToolAddress, (byte)address, (byte)mode, data);
         }
 
         /// <summary>

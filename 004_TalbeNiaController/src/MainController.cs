@@ -172,9 +172,8 @@ namespace TalbeNia.Controller
 
         /// <summary>
         /// Saves the settings on OK. New units are shown at once: the live values take them on
-        /// their next update, and the column titles are given them too. While no link is open the
-        /// frames are built again; with a link the gadgets and their values stay, and only their
-        /// titles change.
+        /// their next update, and the column titles too: while no link is open the frames are
+        /// built again, with a link only the titles change.
         /// </summary>
         private void ShowOptions()
         {

@@ -22,10 +22,10 @@ namespace TalbeNia.Controller
             CultureInfo ci = ConfigurationRegistry.GetLocaleRegistry("Software\\S-NET pro\\Locale");
             if(ci == null)
             {
-                ConfigurationRegistry.SetLocateRegistry("Software\\S-NET pro\\Locale", Thread.CurrentThread.CurrentUICulture);
-                // On first run the stored value is the current UI culture itself, so the UI culture
+                ConfigurationRegistry.SetLocateRegistry("Software\\S-NET pro\\Locale", Thread.CurrentThread.CurrentCulture);
+                // On first run the stored value is the current culture itself, so the UI culture
                 // needs no change.
-                ci = Thread.CurrentThread.CurrentUICulture;;
+                ci = Thread.CurrentThread.CurrentCulture;;
             }
             else
             {

@@ -16,7 +16,6 @@ namespace TalbeNia.Controller
     /// </summary>
     public class RemoconController
     {
-        private const byte ToolAddress = 0xD0;
         private const byte ControlCommand = 0xB0;
 
         /// <summary>
@@ -110,52 +109,42 @@ namespace TalbeNia.Controller
 
         internal static byte[] BuildControlFrame(byte address, Action action, string value, bool flag)
         {
-            byte[] frame = new byte[PacketDefinition.PACKETLENGTH];
-            frame[0] = PacketDefinition.STARTMARK;
-            frame[1] = ToolAddress;
-            frame[2] = address;
-            frame[3] = ControlCommand;
-            frame[4] = ItemLock;
-            frame[9] = (byte)(flag ? 1 : 0);
+            byte[] data = new byte[8];
+            data[0] = ItemLock;
+            data[5] = (byte)(flag ? 1 : 0);
             switch (action)
             {
                 case Action.Power:
-                    frame[4] |= ItemPower;
-                    frame[5] = (byte)(value == "on" ? 1 : 0);
+                    data[0] |= ItemPower;
+                    data[1] = (byte)(value == "on" ? 1 : 0);
                     break;
                 case Action.ACMode:
-                    frame[4] |= ItemMode;
-                    frame[7] = (byte)(0x80 | Array.IndexOf(Modes, value));
+                    data[0] |= ItemMode;
+                    data[3] = (byte)(0x80 | Array.IndexOf(Modes, value));
                     break;
                 case Action.FanSpeed:
                     // The codes of the indoor status (CK0004): auto 0, low 2, mid 4, high 5.
-                    frame[4] |= ItemFanSpeed;
-                    frame[6] = (byte)((value == "low" ? 2 : value == "mid" ? 4 : value == "high" ? 5 : 0) << 5);
+                    data[0] |= ItemFanSpeed;
+                    data[2] = (byte)((value == "low" ? 2 : value == "mid" ? 4 : value == "high" ? 5 : 0) << 5);
                     break;
                 case Action.ACTemp:
-                    frame[4] |= ItemSetTemp;
-                    frame[6] = byte.Parse(value);
+                    data[0] |= ItemSetTemp;
+                    data[2] = byte.Parse(value);
                     break;
                 case Action.WaterPower:
-                    frame[4] |= ItemWaterPower;
-                    frame[10] = (byte)(value == "on" ? 1 : 0);
+                    data[0] |= ItemWaterPower;
+                    data[6] = (byte)(value == "on" ? 1 : 0);
                     break;
                 case Action.WaterMode:
-                    frame[4] |= ItemWaterMode;
-                    frame[10] = (byte)(Array.IndexOf(WaterModes, value) << 4);
+                    data[0] |= ItemWaterMode;
+                    data[6] = (byte)(Array.IndexOf(WaterModes, value) << 4);
                     break;
                 case Action.WaterTemp:
-                    frame[4] |= ItemWaterTemp;
-                    frame[11] = byte.Parse(value);
+                    data[0] |= ItemWaterTemp;
+                    data[7] = byte.Parse(value);
                     break;
             }
-            frame[12] = frame[1];
-            for (int i = 2; i <= 11; i++)
-            {
-                frame[12] ^= frame[i];
-            }
-            frame[13] = PacketDefinition.ENDMARK;
-            return frame;
+            return CommunicationService.BuildFrame(CommunicationService.ToolAddress, address, ControlCommand, data);
         }
     }
 }

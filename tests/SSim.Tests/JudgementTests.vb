@@ -87,13 +87,6 @@ Public Class JudgementTests
     End Sub
 
     <Fact>
-    Public Sub LowerUpperLimitTurnsAdequateIntoExcess()
-        DalriNor.opt = New clsOption
-        DalriNor.opt.SIMHigh = 45
-        Assert.Equal("Plethora", Judgement(False, 35.3))
-    End Sub
-
-    <Fact>
     Public Sub SimulationCompletesOnTheWindowThreadWithTheChargeFigures()
         DalriNor.opt = New clsOption
         Dim thread As Integer

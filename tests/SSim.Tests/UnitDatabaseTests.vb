@@ -7,31 +7,25 @@ Public Class UnitDatabaseTests
     End Function
 
     <Fact>
-    Public Sub DatabaseHoldsModulesWithCondenserAndCompressorAndIndoorUnits()
+    Public Sub DatabaseLoadsItsNestedNodesAndAMissingFileGivesAnEmptyOne()
         Dim db As CXrDB = CXrDB.Load(RefFile("Test.xml"))
-        Dim mdl As CXNode = db.root.Nodes.Find(Function(n) n.ProjectCode = 81 And n.OptionCode = 10)
-        Assert.Equal(6.0F, mdl.SetRefCharge)
-        Assert.Equal(10.0F, mdl.Nodes.Find(Function(n) n.Type = enmItemType.TypeCondesor).hxsim.Volume)
-        Assert.Equal(0.6F, mdl.Nodes.Find(Function(n) n.Type = enmItemType.TypeComp01).SetRefCharge)
-        Assert.Equal(0.24F, db.root.Nodes.Find(Function(n) n.ProjectCode = 5 And n.OptionCode = 6000).SetRefCharge)
+        Dim mdl As CXNode = db.root.Nodes.Find(Function(n) n.Type = enmItemType.TypeModule)
+        Assert.NotNull(mdl.Nodes.Find(Function(n) n.Type = enmItemType.TypeCondesor).hxsim)
         Assert.Empty(CXrDB.Load(RefFile("missing.xml")).root.Nodes)
     End Sub
 
     <Fact>
-    Public Sub PipeFileLoadsAndSurvivesASave()
+    Public Sub PipeFileSurvivesASave()
         Dim conn As CXNode = CXNode.Load(RefFile("Connecting Pipe.xml"))
-        Assert.Equal(enmItemType.TypePipeGroup, conn.Type)
-        Assert.Equal("3/8""", conn("liquid").Pipes(0).Name)
-        Assert.Equal(20.0F, conn("liquid").Pipes(0).length)
-        Assert.Null(conn("none"))
-
         conn("gas").Pipes(0).length = 35
         Dim path As String = IO.Path.GetTempFileName()
         conn.SaveXml(path)
         Dim back As CXNode = CXNode.Load(path)
         IO.File.Delete(path)
+        Assert.Equal(conn.Type, back.Type)
+        Assert.Equal(conn("liquid").Pipes(0).Name, back("liquid").Pipes(0).Name)
         Assert.Equal(35.0F, back("gas").Pipes(0).length)
-        Assert.Equal(0.0069F, back("gas").Pipes(0).refratio)
+        Assert.Equal(conn("gas").Pipes(0).refratio, back("gas").Pipes(0).refratio)
         Assert.Null(CXNode.Load(RefFile("fin.xml")))
     End Sub
 

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Text;
-using System.Threading;
 using TalbeNia.Service;
 using TalbeNia.Shared;
 using Xunit;
@@ -45,17 +44,8 @@ namespace TalbeNia.Tests
         [Fact]
         public void AnEepromDownloadWritesOneCsvRowPerRecordUnderItsLabelsAndTheRawFrames()
         {
-            SynchronizationContext.SetSynchronizationContext(null);
-            ProgramFolder.Enter();
-            if (ServiceManager.CommunicationService == null)
-            {
-                ServiceManager.Initialize();
-            }
-            Project project = ServiceManager.ConfigService.GetProjectByKey("DVM S");
-            ServiceManager.CurrentProject = project;
+            StartServices();
             CommunicationService communication = ServiceManager.CommunicationService;
-            communication.Close();
-            communication.Start(project);
             communication.Status = CommunicationStatus.Connected;
             DeviceErrorHistoryService history = ServiceManager.DeviceErrorHistoryService;
             List<DeviceErrorHistoryServiceState> states = new List<DeviceErrorHistoryServiceState>();

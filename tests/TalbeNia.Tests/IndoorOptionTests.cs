@@ -1,8 +1,13 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
+using System.Windows.Forms;
 using TalbeNia.Controller;
+using TalbeNia.Service;
 using TalbeNia.Shared;
+using TalbeNia.View;
 using Xunit;
+using static TalbeNia.Tests.Line;
 
 namespace TalbeNia.Tests
 {
@@ -12,116 +17,93 @@ namespace TalbeNia.Tests
         private const string Installation = "020000122000200000300020";
         private const string Cycle = "030000132000200000300030";
 
-        // One indoor unit's codes as the frames carry them (general part, then extended part).
-        private readonly Dictionary<int, byte[]> _unit = new Dictionary<int, byte[]>();
-
-        public IndoorOptionTests()
+        /// <summary>
+        /// Indoor unit 0x01's answer to the tool.
+        /// </summary>
+        private static void Answer(byte mode, params byte[] data)
         {
-            Dictionary<IndoorOptionType, IndoorOptionCode> codes = Codes(IndoorOptionType.Product, Product, IndoorOptionType.Installation, Installation, IndoorOptionType.Cycle, Cycle);
-            foreach (KeyValuePair<IndoorOptionType, IndoorOptionCode> code in codes)
-            {
-                byte[] bytes = new byte[12];
-                code.Value.GeneralData.CopyTo(bytes, 0);
-                code.Value.ExtendData.CopyTo(bytes, 6);
-                _unit[(int)code.Key] = bytes;
-            }
-        }
-
-        private static Dictionary<IndoorOptionType, IndoorOptionCode> Codes(params object[] groupsAndCodes)
-        {
-            Dictionary<IndoorOptionType, IndoorOptionCode> codes = new Dictionary<IndoorOptionType, IndoorOptionCode>();
-            for (int i = 0; i < groupsAndCodes.Length; i += 2)
-            {
-                IndoorOptionType group = (IndoorOptionType)groupsAndCodes[i];
-                codes[group] = new IndoorOptionCode(group);
-                codes[group].SetSegmentArray((string)groupsAndCodes[i + 1]);
-            }
-            return codes;
+            Receive(Frame(0x01, CommunicationService.ToolAddress, mode, data));
         }
 
         /// <summary>
-        /// As the program joins them: the frame for each state the machine asks for goes to the
-        /// unit (answering as the stand-in does), its answer, with the start mark stripped, goes to
-        /// ResultPacket. Returns the states sent for; the parts read are added to read.
+        /// A group's code as the unit answers it: its general part (0x18), then its extended part
+        /// (0x19), as the frames carry them.
         /// </summary>
-        private List<IndoorOptionState> Run(IndoorOptionPacketStateMachine machine, IndoorOptionRequest request,
-            Dictionary<IndoorOptionType, IndoorOptionCode> codes, Dictionary<int, string> read)
+        private static void AnswerGroup(IndoorOptionTask task, IndoorOptionType group, string code)
         {
-            machine.Reset();
-            machine.Request = request;
-            List<IndoorOptionState> sent = new List<IndoorOptionState>();
-            IndoorOptionState next = IndoorOptionState.Initial;
-            do
-            {
-                byte[] frame = MainController.IndoorOptionFrame(0x01, request.Task, next, codes);
-                request.Mode = (Mode)frame[3];
-                sent.Add(next);
-
-                byte[] answer = new byte[13];
-                answer[0] = frame[2];
-                answer[1] = frame[1];
-                answer[2] = (byte)(frame[3] == 0xEA ? 0xEA : frame[3] + 0x10);
-                Array.Copy(frame, 4, answer, 3, 8);
-                if (frame[3] == 0x08 || frame[3] == 0x09)
-                {
-                    int offset = frame[3] == 0x08 ? 0 : 6;
-                    if (frame[4] == 1) Array.Copy(frame, 6, _unit[frame[5]], offset, 6);
-                    Array.Copy(_unit[frame[5]], offset, answer, 5, 6);
-                    string part;
-                    read.TryGetValue(frame[5], out part);
-                    read[frame[5]] = part + MainController.IndoorOptionCodeText(answer);
-                }
-                machine.ResultPacket = new PacketReceivedEventArgs(answer, DateTime.Now);
-                next = machine.NextState;
-            } while (next != IndoorOptionState.Initial && next != IndoorOptionState.WriteComplete && sent.Count < 10);
-            return sent;
-        }
-
-        private Dictionary<int, string> Read(IndoorOptionPacketStateMachine machine)
-        {
-            IndoorOptionRequest request = new IndoorOptionRequest();
-            request.Task = IndoorOptionTask.Read;
-            Dictionary<int, string> read = new Dictionary<int, string>();
-            Assert.Equal(new[] { IndoorOptionState.Initial, IndoorOptionState.ReadCycleGeneral, IndoorOptionState.ReadCycleExtend,
-                IndoorOptionState.ReadProductGeneral, IndoorOptionState.ReadProductExtend, IndoorOptionState.ReadInstallGeneral,
-                IndoorOptionState.ReadInstallExtend }, Run(machine, request, null, read).ToArray());
-            Assert.Equal(IndoorOptionState.ReadInstallExtendReceived, machine.CurrentState);
-            return read;
+            IndoorOptionCode optionCode = new IndoorOptionCode(group);
+            optionCode.SetSegmentArray(code);
+            Answer(0x18, new byte[] { (byte)task, (byte)group }.Concat(optionCode.GeneralData).ToArray());
+            Answer(0x19, new byte[] { (byte)task, (byte)group }.Concat(optionCode.ExtendData).ToArray());
         }
 
         [Fact]
-        public void ReadsAllGroupsThenWritesOnlyTheFlaggedOnes()
+        public void TheWriterShowsTheCodesReadAndWritesOnlyTheEditedGroup()
         {
-            IndoorOptionPacketStateMachine machine = new IndoorOptionPacketStateMachine();
-            Dictionary<int, string> read = Read(machine);
-            Assert.Equal(Product, read[1]);
-            Assert.Equal(Installation, read[2]);
-            Assert.Equal(Cycle, read[3]);
+            MainFrame program = StartProgram();
+            // Indoor unit 0x01 on the line.
+            Receive(Frame(0x01, 0xC8, 0x40, 1, 0x02, 24, 4));
+            Dictionary<IndoorOptionType, string> read = new Dictionary<IndoorOptionType, string>();
+            List<string> results = new List<string>();
+            bool productStillTicked = true;
+            Exception failure = null;
 
-            IndoorOptionRequest request = new IndoorOptionRequest();
-            request.Task = IndoorOptionTask.Write;
-            request.MustWriteProductOption = true;
-            request.OptionType = IndoorOptionType.Product;
-            Assert.Equal(new[] { IndoorOptionState.Initial, IndoorOptionState.WriteProductGeneral, IndoorOptionState.WriteProductExtend },
-                Run(machine, request, Codes(IndoorOptionType.Product, "0A1B2C3D4E5F6A7B8C9D0E1F"), new Dictionary<int, string>()).ToArray());
-            Assert.Equal(IndoorOptionState.WriteComplete, machine.NextState);
+            // The writer is modal: the unit answers from inside it.
+            Timer unit = new Timer();
+            unit.Interval = 50;
+            unit.Tick += (sender, e) =>
+            {
+                unit.Stop();
+                IndoorOptionDialog dialog = Application.OpenForms.OfType<IndoorOptionDialog>().Single();
+                try
+                {
+                    Button[] buttons = dialog.Controls.OfType<FlowLayoutPanel>().Single().Controls.OfType<Button>().ToArray();
+                    buttons.Single(b => b.Text == "Read").PerformClick();
+                    Answer(0xEA, (byte)IndoorOptionTask.Read);
+                    AnswerGroup(IndoorOptionTask.Read, IndoorOptionType.Cycle, Cycle);
+                    AnswerGroup(IndoorOptionTask.Read, IndoorOptionType.Product, Product);
+                    AnswerGroup(IndoorOptionTask.Read, IndoorOptionType.Installation, Installation);
+                    foreach (IndoorOptionType group in new[] { IndoorOptionType.Product, IndoorOptionType.Installation, IndoorOptionType.Cycle })
+                    {
+                        read[group] = dialog.GetCode(group);
+                    }
 
-            // Cycle then installation: the machine picks the group after cycle by OptionType.
-            request = new IndoorOptionRequest();
-            request.Task = IndoorOptionTask.Write;
-            request.MustWriteCycleOption = true;
-            request.MustWriteWriteInstallationOption = true;
-            request.OptionType = IndoorOptionType.Installation;
-            Assert.Equal(new[] { IndoorOptionState.Initial, IndoorOptionState.WriteCycleGeneral, IndoorOptionState.WriteCycleExtend,
-                IndoorOptionState.WriteInstallGeneral, IndoorOptionState.WriteInstallExtend },
-                Run(machine, request, Codes(IndoorOptionType.Cycle, "333333333333444444444444", IndoorOptionType.Installation, "222222222222BBBBBBBBBBBB"),
-                new Dictionary<int, string>()).ToArray());
-            Assert.Equal(IndoorOptionState.WriteComplete, machine.NextState);
+                    // Editing the product code ticks it; the write ends with the unit's completion.
+                    dialog.Controls.OfType<TableLayoutPanel>().Single().Controls.OfType<TextBox>().First().Text = "0A1B2C3D4E5F6A7B8C9D0E1F";
+                    buttons.Single(b => b.Text == "Write").PerformClick();
+                    Answer(0xEA, (byte)IndoorOptionTask.Write);
+                    AnswerGroup(IndoorOptionTask.Write, IndoorOptionType.Product, "0A1B2C3D4E5F6A7B8C9D0E1F");
+                    Answer(0xAE, (byte)IndoorOptionTask.Write);
+                    productStillTicked = dialog.MustWrite(IndoorOptionType.Product);
+                    results.AddRange(dialog.Controls.OfType<ListBox>().Single().Items.Cast<string>());
+                }
+                catch (Exception ex)
+                {
+                    failure = ex;
+                }
+                dialog.Close();
+            };
+            unit.Start();
+            ToolStripItem writer = Tool(program, "Indoor Option Writer");
+            writer.Enabled = true;
+            writer.PerformClick();
+            unit.Dispose();
+            if (failure != null) throw failure;
 
-            read = Read(machine);
-            Assert.Equal("0A1B2C3D4E5F6A7B8C9D0E1F", read[1]);
-            Assert.Equal("222222222222BBBBBBBBBBBB", read[2]);
-            Assert.Equal("333333333333444444444444", read[3]);
+            Assert.Equal(Product, read[IndoorOptionType.Product]);
+            Assert.Equal(Installation, read[IndoorOptionType.Installation]);
+            Assert.Equal(Cycle, read[IndoorOptionType.Cycle]);
+            Assert.False(productStillTicked);
+            Assert.Equal(new[] { string.Format(Localizer.GetInstance()["IndoorOption_WritingResult"], "01", IndoorOptionDialog.GroupName(IndoorOptionType.Product)) },
+                results);
+            Assert.Equal(CommunicationStatus.Disconnected, ServiceManager.CommunicationService.Status);
+
+            // The write frame carries the code's general part after the task and the group.
+            Dictionary<IndoorOptionType, IndoorOptionCode> codes = new Dictionary<IndoorOptionType, IndoorOptionCode>();
+            codes[IndoorOptionType.Product] = new IndoorOptionCode(IndoorOptionType.Product);
+            codes[IndoorOptionType.Product].SetSegmentArray("0A1B2C3D4E5F6A7B8C9D0E1F");
+            Assert.Equal("32 D0 01 08 01 01 A0 B1 C2 D3 E4 F5 C8 34",
+                BitConverter.ToString(MainController.IndoorOptionFrame(0x01, IndoorOptionTask.Write, IndoorOptionState.WriteProductGeneral, codes)).Replace('-', ' '));
         }
 
         [Fact]

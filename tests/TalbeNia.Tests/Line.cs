@@ -1,7 +1,11 @@
 using System;
+using System.Linq;
 using System.Threading;
+using System.Windows.Forms;
+using TalbeNia.Controller;
 using TalbeNia.Service;
 using TalbeNia.Shared;
+using TalbeNia.View;
 
 namespace TalbeNia.Tests
 {
@@ -30,18 +34,37 @@ namespace TalbeNia.Tests
             return project;
         }
 
+        private static MainFrame _program;
+
+        /// <summary>
+        /// The main window with its controller, as Program.Main makes them (once: the controller
+        /// stays joined to static events), and the services started as above.
+        /// </summary>
+        public static MainFrame StartProgram()
+        {
+            if (_program == null)
+            {
+                ProgramFolder.Enter();
+                _program = new MainFrame();
+                new MainController(_program);
+            }
+            StartServices();
+            return _program;
+        }
+
+        /// <summary>
+        /// The ribbon's tool shown with this text.
+        /// </summary>
+        public static ToolStripItem Tool(MainFrame frame, string text)
+        {
+            return frame.Controls.OfType<TabControl>().Single().TabPages.Cast<TabPage>()
+                .SelectMany(page => page.Controls.OfType<ToolStrip>()).SelectMany(strip => strip.Items.Cast<ToolStripItem>())
+                .Single(item => item.Text == text);
+        }
+
         public static byte[] Frame(byte sender, byte receiver, byte command, params byte[] data)
         {
-            byte[] frame = new byte[PacketDefinition.PACKETLENGTH];
-            frame[0] = PacketDefinition.STARTMARK;
-            frame[1] = sender;
-            frame[2] = receiver;
-            frame[3] = command;
-            Array.Copy(data, 0, frame, 4, data.Length);
-            frame[12] = frame[1];
-            for (int i = 2; i <= 11; i++) frame[12] ^= frame[i];
-            frame[13] = PacketDefinition.ENDMARK;
-            return frame;
+            return CommunicationService.BuildFrame(sender, receiver, command, data);
         }
 
         public static void Receive(params byte[][] frames)

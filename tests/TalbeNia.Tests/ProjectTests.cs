@@ -52,19 +52,20 @@ namespace TalbeNia.Tests
         [Fact]
         public void RegionFromTheRegistryFiltersProjectsAndAllRegionShowsEvery()
         {
-            MarketDivisionPref pref = MarketDivisionPref.Read(Folder + @"\Projects\MarketDivisionInfo.xml");
-            Project[] projects = Directory.GetFiles(Path.Combine(Folder, "Projects"), "*.dvp").Select(f => Project.Parse(Folder, f)).ToArray();
+            ProgramFolder.Enter();
             string saved = ConfigurationRegistry.GetRegionValue();
             try
             {
                 ConfigurationRegistry.SetRegionValue("Europe");
-                Assert.Equal("Europe", pref.GetCurrentRegion().Key);
-                Assert.Equal(new[] { "DVM S" }, Shown(pref, projects));
+                ConfigurationService config = new ConfigurationService();
+                Assert.Equal("Europe", config.MarketDivisionPref.GetCurrentRegion().Key);
+                Assert.Equal(new[] { "DVM S" }, Shown(config));
 
                 // A region the file does not list is "All Region": no filter.
                 ConfigurationRegistry.SetRegionValue("Mars");
-                Assert.Equal("All Region", pref.GetCurrentRegion().Key);
-                Assert.Equal(new[] { "DVM S", "DVM+4" }, Shown(pref, projects).OrderBy(k => k, StringComparer.Ordinal));
+                config = new ConfigurationService();
+                Assert.Equal("All Region", config.MarketDivisionPref.GetCurrentRegion().Key);
+                Assert.Equal(new[] { "DVM S", "DVM+4" }, Shown(config).OrderBy(k => k, StringComparer.Ordinal));
             }
             finally
             {
@@ -115,11 +116,12 @@ namespace TalbeNia.Tests
             Assert.False(FileControl.ValidDVRFile(path));
         }
 
-        // The filter of ConfigurationService.GenerateProjects.
-        private static string[] Shown(MarketDivisionPref pref, Project[] projects)
+        /// <summary>
+        /// The projects the program offers, in their categories.
+        /// </summary>
+        private static string[] Shown(ConfigurationService config)
         {
-            return projects.Where(p => pref.GetCurrentRegion().Key == "All Region" || p.RegionKeys.Contains(pref.GetCurrentRegion().Key))
-                           .Select(p => p.Key).ToArray();
+            return config.Categories.SelectMany(c => c.Projects).Select(p => p.Key).ToArray();
         }
     }
 }

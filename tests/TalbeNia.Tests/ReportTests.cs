@@ -1,13 +1,9 @@
 using System;
-using System.Drawing;
 using System.IO;
 using System.Linq;
-using System.Reflection;
 using System.Text;
 using System.Text.RegularExpressions;
-using System.Threading;
-using DataDynamics.ActiveReports;
-using DataDynamics.ActiveReports.Export.Pdf;
+using System.Windows.Forms;
 using TalbeNia.Service;
 using TalbeNia.Shared;
 using TalbeNia.View;
@@ -106,24 +102,46 @@ namespace TalbeNia.Tests
         }
 
         [Fact]
-        public void InstallReportWritesAPdfWithAPagePerPageBreak()
+        public void CreateReportSavesAPdfWithAPagePerWizardPage()
         {
-            StartServices();
-            InstallReport report = new InstallReport();
-            report.AddBitmapPanel(new Bitmap(640, 480), false, "Installation");
-            report.AddPageBreak();
-            report.AddBitmapPanel(new Bitmap(640, 300), false, "Device");
-            // ReportEnd would ask where to save; the test saves the document itself.
-            typeof(ActiveReport).GetField("ReportEnd", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(report, null);
-            report.Run();
-            string path = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".pdf");
+            MainFrame program = StartProgram();
+            Receive(Frame(0xC8, 0x00, 0x20, 10, 3, 1, 0), Frame(0x00, 0xC8, 0x41, 51, 36, 36));
+            ToolStripItem wizardTool = Tool(program, "Report Wizard");
+            wizardTool.Enabled = true;
+            wizardTool.PerformClick();
+            ReportWizardDialog wizard = Application.OpenForms.OfType<ReportWizardDialog>().Single();
+            wizard._displayStage = ReportWizardDisplayStage.AutoCheckResult;
+            wizard.DisplayStageUI();
+            string folder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "S-NET pro", "Report");
+            string[] before = Directory.Exists(folder) ? Directory.GetFiles(folder, "*.pdf") : new string[0];
 
-            new PdfExport().Export(report.Document, path);
+            // The report asks where to save it: the name it suggests, in the report folder, is taken.
+            Timer user = new Timer();
+            user.Interval = 200;
+            user.Tick += (sender, e) =>
+            {
+                Form save = Application.OpenForms.Cast<Form>().FirstOrDefault(form => form.Text == "Save File");
+                if (save == null) return;
+                user.Stop();
+                save.Controls.OfType<Button>().Single(button => button.Text == "Save").PerformClick();
+            };
+            user.Start();
+            wizard._uiCreateReportButton.PerformClick();
+            user.Dispose();
+            wizard.Hide();
 
-            string pdf = Encoding.ASCII.GetString(File.ReadAllBytes(path));
-            Assert.StartsWith("%PDF", pdf);
-            Assert.Equal(2, Regex.Matches(pdf, @"/Type\s*/Page\b(?!s)").Count);
-            File.Delete(path);
+            string pdf = Directory.GetFiles(folder, "*.pdf").Except(before).Single();
+            try
+            {
+                string text = Encoding.ASCII.GetString(File.ReadAllBytes(pdf));
+                Assert.StartsWith("%PDF", text);
+                // Installation, devices and the auto check result.
+                Assert.Equal(3, Regex.Matches(text, @"/Type\s*/Page\b(?!s)").Count);
+            }
+            finally
+            {
+                File.Delete(pdf);
+            }
         }
     }
 }

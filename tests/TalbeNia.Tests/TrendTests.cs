@@ -11,6 +11,7 @@ using TalbeNia.Service;
 using TalbeNia.Shared;
 using TalbeNia.View;
 using Xunit;
+using static TalbeNia.Tests.Line;
 
 namespace TalbeNia.Tests
 {
@@ -41,17 +42,8 @@ namespace TalbeNia.Tests
         }
 
         /// <summary>
-        /// The ribbon's tool shown with this text.
-        /// </summary>
-        private ToolStripItem Tool(string text)
-        {
-            return _frame.Controls.OfType<TabControl>().Single().TabPages.Cast<TabPage>()
-                .SelectMany(page => page.Controls.OfType<ToolStrip>()).SelectMany(strip => strip.Items.Cast<ToolStripItem>())
-                .Single(item => item.Text == text);
-        }
-
-        /// <summary>
         /// Saves views holding these keys, as the program saves its trends.
+        /// </summary>
         private void SaveLayout(params DisplayKEY[][] views)
         {
             SortedList<int, ITrendView> list = new SortedList<int, ITrendView>();
@@ -100,7 +92,7 @@ namespace TalbeNia.Tests
             _frame._ultraDockManager.ControlPanes.First().Activate();
             PopupGalleryTool gallery = (PopupGalleryTool)_frame._uiRibbonManager.Tools["TrendSelectedItems"];
             gallery.SelectedItem = gallery.Items.Single(item => item.Tag == entity);
-            Tool("Delete Item").PerformClick();
+            Tool(_frame, "Delete Item").PerformClick();
             Assert.Empty(views[0].GadgetEntities);
             Assert.Empty(gallery.Items);
         }
@@ -109,10 +101,10 @@ namespace TalbeNia.Tests
         public void DeleteWithNothingPickedDoesNothingAndValuesGoToAPaneStillOpen()
         {
             // No pane yet, nothing picked: nothing to delete.
-            Tool("Delete Item").PerformClick();
+            Tool(_frame, "Delete Item").PerformClick();
 
-            Tool("New Trend").PerformClick();
-            Tool("New Trend").PerformClick();
+            Tool(_frame, "New Trend").PerformClick();
+            Tool(_frame, "New Trend").PerformClick();
             DockableControlPane active = _frame._ultraDockManager.ControlPanes.Last();
             Label close = ((Control)active.Control).Parent.Controls.OfType<Panel>().SelectMany(bar => bar.Controls.OfType<Label>()).Single(l => l.Text == "X");
             typeof(Control).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(close, new object[] { EventArgs.Empty });
@@ -120,7 +112,7 @@ namespace TalbeNia.Tests
 
             GadgetEntity entity = new GadgetEntity(new DisplayKEY(0, "406"), new Metric(), false);
             ServiceManager.DisplayService.OnGagetValueEntityAdded(entity);
-            Tool(LocalText.GetInstance().GetAppText("MenuGraph_Graph_Add")).PerformClick();
+            Tool(_frame, LocalText.GetInstance().GetAppText("MenuGraph_Graph_Add")).PerformClick();
             entity.Selected = true;
             Assert.Equal(new[] { entity }, open.GadgetEntities);
         }
