@@ -289,6 +289,11 @@ namespace Infragistics.Win.UltraWinDock
             page.Controls.Remove(pane.Panel);
             _tabs.TabPages.Remove(page);
             page.Dispose();
+            // Mono's tab control keeps the index when the selected page is taken off and leaves
+            // the page now there hidden: it is selected afresh.
+            int selected = _tabs.SelectedIndex;
+            _tabs.SelectedIndex = -1;
+            _tabs.SelectedIndex = selected;
         }
 
         /// <summary>
