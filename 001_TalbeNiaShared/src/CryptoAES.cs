@@ -67,7 +67,7 @@ namespace TalbeNia.Shared
         public static void Encrypt(string fileIn, string fileOut, string Password)
         {
             FileStream fsIn = new FileStream(fileIn, FileMode.Open, FileAccess.Read);
-            FileStream fsOut = new FileStream(fileOut, FileMode.OpenOrCreate, FileAccess.Write);
+            FileStream fsOut = new FileStream(fileOut, FileMode.Create, FileAccess.Write);
 
             // Get Key and IV from password string given.
             PasswordDeriveBytes pdb = new PasswordDeriveBytes(Password, _salt);
@@ -126,7 +126,7 @@ namespace TalbeNia.Shared
         public static void Decrypt(string fileIn, string fileOut, string Password)
         {
             FileStream fsIn = new FileStream(fileIn, FileMode.Open, FileAccess.Read);
-            FileStream fsOut = new FileStream(fileOut, FileMode.OpenOrCreate, FileAccess.Write);
+            FileStream fsOut = new FileStream(fileOut, FileMode.Create, FileAccess.Write);
             PasswordDeriveBytes pdb = new PasswordDeriveBytes(Password, _salt);
 
             Rijndael alg = Rijndael.Create();
@@ -139,14 +139,22 @@ namespace TalbeNia.Shared
             byte[] buffer = new byte[bufferLen];
             int bytesRead;
 
-            do
+            try
             {
-                bytesRead = fsIn.Read(buffer, 0, bufferLen);
-                cs.Write(buffer, 0, bytesRead);
-            } while (bytesRead != 0);
+                do
+                {
+                    bytesRead = fsIn.Read(buffer, 0, bufferLen);
+                    cs.Write(buffer, 0, bytesRead);
+                } while (bytesRead != 0);
 
-            cs.Close();
-            fsIn.Close();
+                cs.Close();
+            }
+            finally
+            {
+                // A wrong password or a corrupt file throws at the last block; both files close.
+                fsIn.Close();
+                fsOut.Close();
+            }
         }
         #endregion
     }

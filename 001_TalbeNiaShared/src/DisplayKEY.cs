@@ -71,9 +71,9 @@ namespace TalbeNia.Shared
 
         public override bool Equals(object obj)
         {
-           // Equality compares only hash codes, so two different keys whose hashes collide are
-           // treated as equal. A null obj throws.
-           return  _key.GetHashCode() == obj.GetHashCode();
+           // Equal when the other object is a DisplayKEY with the same key text.
+           DisplayKEY other = obj as DisplayKEY;
+           return other != null && _key == other._key;
         }
     }
 }

@@ -247,7 +247,7 @@ namespace TalbeNia.Shared
         /// <param name="_dataEntity">Data Entity</param>
         private void Update(DataEntity _dataEntity)
         {
-            // Missing data shows "-"; row and events are not updated on this path.
+            // Missing data shows "-"; the row and listeners are told as for any value.
             if (_dataEntity.Data == null)
             {
                 _value = null;
@@ -355,12 +355,12 @@ namespace TalbeNia.Shared
                                     {
                                         // Cuts after the first _flagValueShowMax '/' separators;
                                         // example "a/b/c/d" with max 2 gives "a/b".
+                                        // With fewer separators the whole text is kept.
                                         int indexPos = str.IndexOf('/', maxPos + 1);
+                                        if (indexPos < 0) { maxPos = str.Length; break; }
                                         maxPos = (indexPos > maxPos) ? indexPos : maxPos;
                                     }
 
-                                    // If no '/' follows the first character, maxPos stays 0 and
-                                    // the text becomes empty.
                                     str = str.Substring(0, maxPos);
                                     _value = str;
                                 }
@@ -378,28 +378,28 @@ namespace TalbeNia.Shared
                 {
                     SystemLogger.WriteLine("DisplayType is not matching with protocol type", false);
                 }
+            }
 
-                if (_referenceRow != null)
+            if (_referenceRow != null)
+            {
+                // Cleared first so a bound grid sees a change even when the same object is
+                // written back.
+                _referenceRow[_referenceColumnIndex] = null;
+                if (_value is Bitmap)
                 {
-                    // Cleared first so a bound grid sees a change even when the same object is
-                    // written back.
-                    _referenceRow[_referenceColumnIndex] = null;
-                    if (_value is Bitmap)
-                    {
-                        // Images go in directly so the grid draws them; other styles store the
-                        // entity, shown through ToString.
-                        _referenceRow[_referenceColumnIndex] = _value;
-                    }
-                    else
-                    {
-                        _referenceRow[_referenceColumnIndex] = this;
-                    }
+                    // Images go in directly so the grid draws them; other styles store the
+                    // entity, shown through ToString.
+                    _referenceRow[_referenceColumnIndex] = _value;
                 }
+                else
+                {
+                    _referenceRow[_referenceColumnIndex] = this;
+                }
+            }
 
-                if (ValueChanged != null)
-                {
-                    ValueChanged(this, new GagetEntityEventArgs(this));
-                }
+            if (ValueChanged != null)
+            {
+                ValueChanged(this, new GagetEntityEventArgs(this));
             }
         }
         /// <summary>

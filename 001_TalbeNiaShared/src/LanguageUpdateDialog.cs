@@ -48,7 +48,7 @@ namespace TalbeNia.Shared
                 bool isSNETSheetExist = false;
                 for (int i = 0; i < entries.Count; i++)
                 {
-                    if (entries[i].Title.Text != "S-NET pro language translation") break;
+                    if (entries[i].Title.Text != "S-NET pro language translation") continue;
                     isSNETSheetExist = true;
 
                     AtomLink link = entries[i].Links.FindService(GDataSpreadsheetsNameTable.WorksheetRel, "application/atom+xml");

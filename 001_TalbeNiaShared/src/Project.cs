@@ -79,9 +79,10 @@ namespace TalbeNia.Shared
         /// <returns>프로젝트 정보</returns>
         public static Project Parse(string curentDirectory, string filePath)
         {
-            // The reader is never disposed here, so the file stays open until finalization.
-            XmlReader reader = XmlReader.Create(filePath);
-            XPathDocument document = new XPathDocument(reader);
+            XPathDocument document;
+            // The whole file is read into the document, and the reader is closed at once.
+            using (XmlReader reader = XmlReader.Create(filePath))
+                document = new XPathDocument(reader);
             XPathNavigator navigator = document.CreateNavigator();
 
             string testString = navigator.SelectSingleNode("Project").GetAttribute("test", "");

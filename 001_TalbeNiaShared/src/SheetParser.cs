@@ -21,10 +21,11 @@ namespace TalbeNia.Shared
         internal void Parse(ListEntry.Custom custom, int rowIndex)
         {
             // Column names look like "<keyword>1<language>". The text before the first '1' is the
-            // keyword, and the text after it, up to any further '1', is the language. A name
-            // without '1' gives an empty keyword.
+            // keyword, and the text after it, up to any further '1' or to the end, is the
+            // language. A name without '1' gives an empty keyword.
             string kewordName = GetTokenizedString(custom.LocalName);
-            string languageName = GetTokenizedString(custom.LocalName.Remove(0, kewordName.Length + 1));
+            string languageName = custom.LocalName.Remove(0, kewordName.Length + 1);
+            if (languageName.Contains("1")) languageName = GetTokenizedString(languageName);
 
             // Lower-case column names are mapped back to the "zh-CHS" culture name so the table
             // name matches that culture.

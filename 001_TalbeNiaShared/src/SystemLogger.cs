@@ -5,6 +5,7 @@ using System.Diagnostics;
 using System.Text;
 using System.Timers;
 using System.Runtime.InteropServices;
+using System.Runtime.CompilerServices;
 using System.Windows.Forms;
 
 namespace TalbeNia.Shared
@@ -63,8 +64,10 @@ namespace TalbeNia.Shared
 
         /// <summary>
         /// Creates the instance on first use, even when logging is already running, so the
-        /// day-change timer always starts before the first log file is opened.
+        /// day-change timer always starts before the first log file is opened. Start and Stop run
+        /// one at a time, so the timer's restart and a first WriteLine open one file between them.
         /// </summary>
+        [MethodImpl(MethodImplOptions.Synchronized)]
         private static void Start()
         {
             if (instance == null)
@@ -95,6 +98,7 @@ namespace TalbeNia.Shared
             remover.DynamicInvoke();
         }
 
+        [MethodImpl(MethodImplOptions.Synchronized)]
         public static void Stop()
         {
             if (!_isLogging) // 중복실행 방지 코드추가

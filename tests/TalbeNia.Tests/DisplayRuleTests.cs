@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Xml.XPath;
 using TalbeNia.Shared;
 using TalbeNia.Shared.Gadget;
 using Xunit;
@@ -57,8 +58,19 @@ namespace TalbeNia.Tests
             // A reserved word with ADDR is keyed by the row's address.
             GadgetEntity sent;
             Assert.True(outdoor.GetValueEntity(new DisplayKEY(201, "#COMM_SND_201"), out sent));
+            // Keys are equal by their text alone.
+            Assert.False(new DisplayKEY(-1, "406").Equals("406"));
+            Assert.False(new DisplayKEY(0x01, "406").Equals(null));
             _frames[0].UpdateDataEntity(new DataEntity { ID = "406", SenderAddress = 0x01, Data = 5.6, Unit = MeasureType.kW });
             Assert.Equal("5.6 kW", indoor.DataSource.Rows[0][2].ToString());
+            // Data that is gone is announced too.
+            GadgetEntity power;
+            Assert.True(indoor.GetValueEntity(new DisplayKEY(0x01, "406"), out power));
+            bool announced = false;
+            power.ValueChanged += (s, e) => announced = true;
+            _frames[0].UpdateDataEntity(new DataEntity { ID = "406", SenderAddress = 0x01, Data = null, Unit = MeasureType.kW });
+            Assert.True(announced);
+            Assert.Equal("-", indoor.DataSource.Rows[0][2].ToString());
 
             // The image gadget loads its picture and places its factors on its single address.
             ImageGadget image = (ImageGadget)_frames[1].ChildGadgets.Single();
@@ -86,6 +98,20 @@ namespace TalbeNia.Tests
 
             // The address is used up.
             Assert.False(condition.Evaluate(Step(201, 4), out noMore));
+        }
+
+        [Fact]
+        public void MaskTextShowsItsFirstFlagsAndANameWithoutTextIsEmpty()
+        {
+            GadgetEntity mask = new GadgetEntity(new DisplayKEY(0, "Mask"), new Metric(), false) { FlagValueShowMax = 2 };
+            mask.HoldingDataEntity = new DataEntity { ID = "Mask", Type = DataEntityType.MASK, Data = "a/b/c" };
+            Assert.Equal("a/b", mask.ToString());
+            mask.HoldingDataEntity = new DataEntity { ID = "Mask", Type = DataEntityType.MASK, Data = "a" };
+            Assert.Equal("a", mask.ToString());
+
+            XPathNavigator name = new XPathDocument(new StringReader("<Name xmlns=\"urn:AirKitRuleSchema\"><String Language=\"xx\">x</String></Name>")).CreateNavigator();
+            name.MoveToFirstChild();
+            Assert.Equal(string.Empty, DisplayRuleParser.GetLocalizedValueFromNameElement(name, new Metric()));
         }
 
         private static DataEntity Step(int address, int step)

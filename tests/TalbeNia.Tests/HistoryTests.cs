@@ -52,7 +52,7 @@ namespace TalbeNia.Tests
             EventHandler<DeviceErrorHistoryStateEventArgs> onState = (sender, e) => states.Add(e.State);
             history.StateChanged += onState;
             string folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-            history.BaseInfo = new BackupInfo { BackupDirectory = folder, ModelName = "DVM S", ModelKey = "DVM S", Version = "1.0" };
+            history.BaseInfo = new BackupInfo { BackupDirectory = folder, ModelName = "DVM S/AM", ModelKey = "DVM S", Version = "1.0" };
             try
             {
                 history.RequestErrorHistory();
@@ -63,7 +63,8 @@ namespace TalbeNia.Tests
                 Receive(Frame(0xC8, 0xD0, 0x60, 0));
 
                 Assert.Equal(new[] { DeviceErrorHistoryServiceState.DeviceResponded, DeviceErrorHistoryServiceState.DownloadFinished }, states.ToArray());
-                string[] csv = File.ReadAllLines(Directory.GetFiles(history.BackupFolder, "*-DVM S-EEPROM.csv").Single(), Encoding.GetEncoding(51949));
+                Assert.EndsWith("S-DVM S_AM-OutdoorHistory", history.BackupFolder);
+                string[] csv = File.ReadAllLines(Directory.GetFiles(history.BackupFolder, "*-DVM S_AM-EEPROM.csv").Single(), Encoding.GetEncoding(51949));
                 Assert.Equal(11, csv.Length);
                 Assert.Equal("Model: DVM S", csv[1]);
                 Assert.Equal("[Unit2]", csv[7].Split(',')[46]);
@@ -80,7 +81,7 @@ namespace TalbeNia.Tests
                 Assert.Equal("-48", history.ErrorDataTable[1].Rows[0]["Unit2-고압"]);
                 Assert.Equal(68, history.IndoorHistories[0][1].RoomTemp);
 
-                string[] raw = File.ReadAllLines(Directory.GetFiles(history.BackupFolder, "*-DVM S-EEPROM.txt").Single());
+                string[] raw = File.ReadAllLines(Directory.GetFiles(history.BackupFolder, "*-DVM S_AM-EEPROM.txt").Single());
                 Assert.Equal("ModelName=DVM S", raw[1]);
                 string[] frames = raw.Where(line => line.StartsWith("RCV/")).ToArray();
                 // The two block starts and the two records of 136 frames each.

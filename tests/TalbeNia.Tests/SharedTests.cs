@@ -69,6 +69,27 @@ namespace TalbeNia.Tests
         }
 
         [Fact]
+        public void AFileEncryptedAndDecryptedOverLongerFilesComesBackWhole()
+        {
+            string plain = Path.GetTempFileName(), cipher = Path.GetTempFileName(), back = Path.GetTempFileName();
+            try
+            {
+                File.WriteAllText(plain, "abc");
+                File.WriteAllBytes(cipher, new byte[100]);
+                File.WriteAllBytes(back, new byte[100]);
+                CryptoAES.Encrypt(plain, cipher, "key");
+                CryptoAES.Decrypt(cipher, back, "key");
+                Assert.Equal("abc", File.ReadAllText(back));
+            }
+            finally
+            {
+                File.Delete(plain);
+                File.Delete(cipher);
+                File.Delete(back);
+            }
+        }
+
+        [Fact]
         public void IndoorOptionCodeSplitsHexIntoSwappedGeneralAndExtendedBytes()
         {
             IndoorOptionCode code = new IndoorOptionCode(IndoorOptionType.Product);

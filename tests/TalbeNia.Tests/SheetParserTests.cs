@@ -19,7 +19,7 @@ namespace TalbeNia.Tests
             string sheetFile = Path.Combine(folder, "sheet.xml");
             File.WriteAllText(sheetFile,
                 "<Spreadsheet Title=\"S-NET pro language translation\"><Worksheet Title=\"Application\">" +
-                "<Row><Cell Name=\"Key1Name1\">Idiom_OK</Cell><Cell Name=\"Language1default1\">OK</Cell><Cell Name=\"Language1zh-CHS1\">确定</Cell></Row>" +
+                "<Row><Cell Name=\"Key1Name1\">Idiom_OK</Cell><Cell Name=\"Language1default1\">OK</Cell><Cell Name=\"Language1zh-CHS1\">确定</Cell><Cell Name=\"Language1fr\">D'accord</Cell></Row>" +
                 "<Row><Cell Name=\"Key1Name1\">Idiom_Cancel</Cell><Cell Name=\"Language1default1\">Cancel</Cell><Cell Name=\"Language1zh-CHS1\"></Cell></Row>" +
                 "</Worksheet></Spreadsheet>");
             string oldDirectory = Environment.CurrentDirectory;
@@ -43,6 +43,7 @@ namespace TalbeNia.Tests
 
                 Assert.Equal(new[] { "Application-default:Idiom_OK=OK", "Application-default:Idiom_Cancel=Cancel" }, ReadLang(Path.Combine(folder, "Application-default.lang")));
                 Assert.Equal(new[] { "Application-zh-CHS:Idiom_OK=确定" }, ReadLang(Path.Combine(folder, "Application-zh-CHS.lang")));
+                Assert.Equal(new[] { "Application-fr:Idiom_OK=D'accord" }, ReadLang(Path.Combine(folder, "Application-fr.lang")));
             }
             finally
             {

@@ -103,11 +103,11 @@ namespace TalbeNia.Shared.Gadget
             settings.Schemas = schemaSet;
             settings.ValidationEventHandler += new ValidationEventHandler(ValidationErrorEventHandler);
 
-            XmlReader reader = XmlReader.Create(targetFilePath, settings);
-
+            XPathDocument xpathDoc;
             // Validation runs while XPathDocument reads the file, so errors are reported before
             // any frame is built.
-            XPathDocument xpathDoc = new XPathDocument(reader);
+            using (XmlReader reader = XmlReader.Create(targetFilePath, settings))
+                xpathDoc = new XPathDocument(reader);
             _currentNavigator = xpathDoc.CreateNavigator();
             _namespaceManager = new XmlNamespaceManager(_currentNavigator.NameTable);
             _namespaceManager.AddNamespace("ns", "urn:AirKitRuleSchema");
@@ -196,7 +196,7 @@ namespace TalbeNia.Shared.Gadget
         /// <summary>
         /// Picks text in this order: the ResourceID attribute, then a String child carrying an ID,
         /// then a String for the current UI language, then a String with no Language attribute. If
-        /// none of these exists, valueNode is null.
+        /// none of these exists, the text is empty.
         /// </summary>
         public static string GetLocalizedValueFromNameElement(XPathNavigator thisNavigator, Metric currentMetric)
         {
@@ -224,7 +224,7 @@ namespace TalbeNia.Shared.Gadget
                 if (valueNode == null)   // 설정된 언어 코드의 값이 없을 때
                     valueNode = thisNavigator.SelectSingleNode("child::ns:String[not(@Language)]", _namespaceManager);
 
-                value = valueNode.Value;
+                value = valueNode == null ? string.Empty : valueNode.Value;
             }
 
             string showMetric = thisNavigator.GetAttribute("ShowMetric", "");

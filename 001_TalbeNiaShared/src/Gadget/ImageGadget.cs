@@ -137,9 +137,10 @@ namespace TalbeNia.Shared.Gadget
             string imgPath = _parser.CurrentNavigator.GetAttribute("ImgPath", "");
             if (imgPath != string.Empty && File.Exists(imgPath))
             {
-                // Image.FromFile keeps the file locked until the image is disposed. An empty or
-                // missing path leaves DataSource null.
-                _image = System.Drawing.Image.FromFile(imgPath);
+                // A copy is kept, so the file is closed at once. An empty or missing path leaves
+                // DataSource null.
+                using (System.Drawing.Image file = System.Drawing.Image.FromFile(imgPath))
+                    _image = new System.Drawing.Bitmap(file);
             }
 
             XPathNodeIterator itrFactor = _parser.Select("./ns:Factor");

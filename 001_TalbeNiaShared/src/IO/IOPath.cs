@@ -41,7 +41,7 @@ namespace TalbeNia.Shared.IO
 
             // DateTime.Now is read separately for date and each time part, so a call spanning a
             // second or midnight can mix values.
-            return String.Format(date + time + "-" + tag + "." + fileExtension);
+            return date + time + "-" + tag + "." + fileExtension;
         }
 
         /// <summary>
@@ -75,7 +75,8 @@ namespace TalbeNia.Shared.IO
         /// <returns>Path</returns>
         public static string GenerateErrorHistoryDirectory(string basePath, string model)
         {
-            // Unlike the record variant, the model name is not sanitized here.
+            // As in the record variant, each reserved file-name character becomes '_'.
+            model = string.Join("_", model.Split('/', '\\', ':', '*', '?', '\"', '<', '>', '|'));
             return GenerateRecordDirectoryInternal(basePath, "-OutdoorHistory", model);
         }
 
