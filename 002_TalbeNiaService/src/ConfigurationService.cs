@@ -564,7 +564,7 @@ namespace TalbeNia.Service
                     }
                 }
 
-                string[] dirList = Directory.GetDirectories(path, "*.", SearchOption.AllDirectories);
+                string[] dirList = Directory.GetDirectories(path, "*", SearchOption.AllDirectories);
                 foreach (string dirName in dirList)
                 {
                     DirectoryInfo dirInfo = new DirectoryInfo(dirName);

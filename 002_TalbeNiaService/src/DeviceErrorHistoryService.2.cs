@@ -35,9 +35,9 @@ namespace TalbeNia.Service
         {
             // The count is a 16-bit little-endian value with byte 4 low and byte 5 high. For
             // example, 0x2C, 0x01 gives 44 + 256 * 1 = 300. It is stored on the first entry only,
-            // so the error code packet must have produced at least one entry.
+            // when the error code packet produced one.
             int result = Convert.ToInt32(e.Packet[4]) + 256 * Convert.ToInt32(e.Packet[5]);
-            _eepromHistories[0].ResetCount = result.ToString();
+            if (_eepromHistories.Count > 0) _eepromHistories[0].ResetCount = result.ToString();
             // This is the last step of the chain: error codes, then key operations, then key
             // resets. Clearing the receive type before raising the finished state means listeners
             // see the link idle.
@@ -103,8 +103,8 @@ namespace TalbeNia.Service
                 int addressCount = e.Packet.Length / 3;
 
                 // Records are 3-byte triplets: address, code low byte, code high byte. A trailing
-                // partial triplet makes the index read throw, which ends in the catch below.
-                for (int i = 0; i < e.Packet.Length; i+= 3)
+                // partial triplet is left out.
+                for (int i = 0; i + 2 < e.Packet.Length; i+= 3)
                 {
                     string Address = Convert.ToInt32(e.Packet[i]).ToString();
                     if (Address.Length == 1)

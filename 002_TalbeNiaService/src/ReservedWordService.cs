@@ -106,7 +106,7 @@ namespace TalbeNia.Service
             {
                 double value = 0.0;
                 // Unparsable data leaves value at 0.0.
-                double.TryParse(Convert.ToString(dataEntity.Data), NumberStyles.Any, NumberFormatInfo.InvariantInfo, out value);
+                double.TryParse(Convert.ToString(dataEntity.Data, CultureInfo.InvariantCulture), NumberStyles.Any, NumberFormatInfo.InvariantInfo, out value);
 
                 // A sender not yet registered through UpdateDeviceTotalNum is not stored; its own
                 // value is then sent as the sum.

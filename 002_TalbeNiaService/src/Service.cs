@@ -381,8 +381,8 @@ namespace TalbeNia.Service
             }
             else
             {
-                byte[] decryptBuff = CryptoAES.Decrypt(buff, "DISPLAY_RULE_KEY_PLACEHOLDER");
                 fs.Close();
+                byte[] decryptBuff = CryptoAES.Decrypt(buff, "DISPLAY_RULE_KEY_PLACEHOLDER");
                 return decryptBuff; 
             }
         }
@@ -536,10 +536,9 @@ namespace TalbeNia.Service
         /// </summary>
         private bool SaveRegistry(ReadOnlyCollection<RecentlyUsedFileInfo> recentlyUsedList)
         {
+            RegistryKey registry = null;
             try
             {
-                RegistryKey registry = null;
-
                 // Step 1. Remove the exist registry
                 String rootKey = "Software\\S-NET pro\\Recently";
 
@@ -566,6 +565,7 @@ namespace TalbeNia.Service
             }
             catch
             {
+                if (registry != null) registry.Close();
                 return false;
             }
         }

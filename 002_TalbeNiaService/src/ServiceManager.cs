@@ -80,9 +80,14 @@ namespace TalbeNia.Service
         private static void ChangeProject(Project newProject)
         {
             // Communication stops before the switch; ProjectChanging is raised before
-            // _currentProject changes, so handlers still see the old project.
+            // _currentProject changes, so handlers still see the old project, and the new one in
+            // the event's arguments.
             EndProject();
             CommunicationService.Close();
+            if (ProjectChanging != null)
+            {
+                ProjectChanging(null, new ProjectEventArgs(newProject));
+            }
             if (ServiceStateChanged != null)
             {
                 ServiceStateChanged(null, new ServiceStateEventArgs(ServiceState.ProjectChanging));

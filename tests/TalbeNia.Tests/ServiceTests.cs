@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Threading;
 using System.Windows.Forms;
@@ -95,6 +96,21 @@ namespace TalbeNia.Tests
             Assert.Equal(8.6, (double)displayed.FindLast(d => d.ID == "#SUM_406").Data, 6);
             Assert.Equal(8.6, double.Parse(ServiceManager.ReportDataService.GetOptionData("#SUM_406")), 6);
             Assert.Equal("5", ServiceManager.DisplayService.GetGadgetEntity(new DisplayKEY(0x01, "406")).Value.ToString());
+
+            // Where the decimal separator is a comma: indoor 0x00 now at 3.2 kW.
+            CultureInfo culture = Thread.CurrentThread.CurrentCulture;
+            Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");
+            ServiceManager.DisplayService.DataEntityUpdated += onDisplay;
+            try
+            {
+                Receive(Frame(0x00, 0xC8, 0x41, 51, 32, 32));
+            }
+            finally
+            {
+                ServiceManager.DisplayService.DataEntityUpdated -= onDisplay;
+                Thread.CurrentThread.CurrentCulture = culture;
+            }
+            Assert.Equal(8.2, (double)displayed.FindLast(d => d.ID == "#SUM_406").Data, 6);
         }
 
         [Fact]
