@@ -644,7 +644,7 @@ namespace TalbeNia.Controller
                 _lastCheckedCategory.InitializeChecked(false);
             }
 
-            if (projectButton.Key != "Open Project")
+            if ((projectButton.Owner as PopupMenuTool).Key != "Open Project")
             {
                 PopupMenuTool parentMenu = projectButton.Owner as PopupMenuTool;
                 parentMenu.InitializeChecked(true);

@@ -275,14 +275,14 @@ namespace TalbeNia.Controller
         }
 
         /// <summary>
-        /// This handler treats a change of the Active property as the pane closing: it removes the
-        /// view and the panel, and re-enables the new-trend button.
+        /// When the pane is closed, this handler removes the view and the panel, and re-enables the
+        /// new-trend button; other property changes, such as activation, leave the pane.
         /// </summary>
         private void dockableControlPane_SubObjectPropChanged(Infragistics.Shared.PropChangeInfo propChange)
         {
             if (propChange.PropId is PropertyIds)
             {
-                if ((PropertyIds)propChange.PropId == PropertyIds.Active)
+                if ((PropertyIds)propChange.PropId == PropertyIds.Closed)
                 {
                     DockableControlPane pane = propChange.Source as DockableControlPane;
                     // Closing the last pane disables the trend tools again.
@@ -651,12 +651,10 @@ namespace TalbeNia.Controller
 
         private void _uiRibbonManager_BeforeRibbonTabSelected(object sender, BeforeRibbonTabSelectedEventArgs e)
         {
-            // Leaving the trend tab ends add mode in the UI without calling the display service
-            // reset that ResetSelectionMode makes.
-            if (e.Tab.Key != "Trend")
+            // Leaving the trend tab ends add mode, in the UI and in the display service.
+            if (e.Tab.Key != "Trend" && _isAddMode)
             {
-                _isAddMode = false;
-                _uiAddItemButton.SharedProps.Caption = LocalText.GetInstance().GetAppText("MenuGraph_Graph_Add");
+                ResetSelectionMode();
             }
         }
     }

@@ -128,7 +128,7 @@ namespace Infragistics.Win.UltraWinDock
 
     public enum PropertyIds
     {
-        Active
+        Closed
     }
 
     public class ControlPaneEventArgs : EventArgs
@@ -364,7 +364,7 @@ namespace Infragistics.Win.UltraWinDock
 
     /// <summary>
     /// A pane holding one control under a caption bar whose button closes the pane; the close
-    /// button then raises SubObjectPropChanged with PropertyIds.Active.
+    /// button then raises SubObjectPropChanged with PropertyIds.Closed.
     /// </summary>
     public class DockableControlPane
     {
@@ -399,7 +399,7 @@ namespace Infragistics.Win.UltraWinDock
             closeButton.Click += (sender, e) =>
             {
                 Close();
-                if (SubObjectPropChanged != null) SubObjectPropChanged(new Infragistics.Shared.PropChangeInfo(this, PropertyIds.Active));
+                if (SubObjectPropChanged != null) SubObjectPropChanged(new Infragistics.Shared.PropChangeInfo(this, PropertyIds.Closed));
             };
             _caption.Click += (sender, e) => Activate();
 

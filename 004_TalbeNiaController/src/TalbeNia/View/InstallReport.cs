@@ -104,6 +104,7 @@ namespace TalbeNia.View
 				}
 			}
 			Directory.SetCurrentDirectory(currentPath);
+			saveFileDialog.Dispose();
 		}
 		/// <summary>
 		/// A full-page panel starts after a page break and is scaled to 10.351 in high. Otherwise
