@@ -55,9 +55,8 @@ Public Class CArg
                     ' TickCount is in milliseconds and wraps around.
                     .ReceiveTime = My.Computer.Clock.TickCount
                     .Head = Left(cmd, 2)
-                    ' Taken from the end of the whole string, so it is byte 13 only when cmd is
-                    ' exactly 28 characters.
-                    .Tail = Right(cmd, 2)
+                    ' Byte 13, whatever follows it in the string.
+                    .Tail = Mid(cmd, 27, 2)
                     ' Sender is byte 1, Receiver byte 2, Mode byte 3, Data bytes 4 to 11 and
                     ' ChkSumStr byte 12.
                     .Sender = Mid(cmd, 3, 2)
@@ -74,7 +73,7 @@ Public Class CArg
     End Sub
 
     ''' <summary>
-    ''' buffStr is not copied, so SaveResult on a clone writes empty fields.
+    ''' buffStr is copied too, so SaveResult on a clone writes the same fields.
     ''' </summary>
     Public Function Clone() As CArg
         Dim RST As New CArg
@@ -92,6 +91,7 @@ Public Class CArg
                 .Data(i) = Me.Data(i)
             Next
             .Valid = Me.Valid
+            .buffStr = CType(Me.buffStr.Clone(), String())
         End With
         Return RST
     End Function

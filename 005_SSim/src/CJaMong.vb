@@ -102,11 +102,11 @@ Public Class CJaMong
                     TimeOutCheckStopWatch.Start()
                     While True
                         count2 = .BytesToRead
-                        ' Exactly Count bytes must be buffered. If more arrive between polls, the
-                        ' count never matches and the wait times out after 900 ms.
-                        If count2 = Count Then
-                            ReDim buff(count2 - 1)
-                            .Read(buff, 0, count2)  '.BytesToRead가 계속 증가하므로 연결 포트에서 읽어들인 Byte수를 한번 읽어서 설정하여야 합니다.
+                        ' Once Count bytes are buffered, those Count are read; any that follow stay
+                        ' for the next read.
+                        If count2 >= Count Then
+                            ReDim buff(Count - 1)
+                            .Read(buff, 0, Count)  '.BytesToRead가 계속 증가하므로 연결 포트에서 읽어들인 Byte수를 한번 읽어서 설정하여야 합니다.
 
                             For i = 0 To UBound(buff)
                                 ' Padding and then keeping the last two characters turns 0x5 into
@@ -150,6 +150,7 @@ Public Class CJaMong
 
             If TypeOf e.UserState Is CArg Then
                 Dim arg As CArg = CType(e.UserState, CArg)
+                RaiseEvent ReadReceived(arg)
             ElseIf TypeOf e.UserState Is CCmd Then
                 Dim cmd As CCmd = CType(e.UserState, CCmd)
                 RaiseEvent CommandComplete(cmd)

@@ -98,5 +98,6 @@ Public Class Result
             End If
 
         End If
+        frm.Dispose()
     End Sub
 End Class

@@ -34,9 +34,10 @@ Public Class clsOption
     ''' </summary>
     Public Shared Function Load(ByVal filename As String) As clsOption
         Dim RST As New clsOption
+        Dim myFileStream As StreamReader = Nothing
         Try
             Dim mySerializer As New System.Xml.Serialization.XmlSerializer(GetType(clsOption))
-            Dim myFileStream As New StreamReader(filename)
+            myFileStream = New StreamReader(filename)
             RST = CType(mySerializer.Deserialize(myFileStream), SSim.clsOption)
 
             ' Pads User to at least four entries. For example, one stored entry gets three added,
@@ -49,6 +50,7 @@ Public Class clsOption
             myFileStream.Close()
             myFileStream.Dispose()
         Catch ex As Exception
+            If myFileStream IsNot Nothing Then myFileStream.Close()
         End Try
         Return RST
     End Function

@@ -812,6 +812,7 @@ Public Class frmRef
             Result11.SetPipe(ConnPipe)
 
         End If
+        dlg2.Dispose()
     End Sub
 
     Dim RefrigerantResult As Integer
