@@ -934,9 +934,10 @@ namespace TalbeNia.View
 
 		private void ReportWizardDialog_FormClosing(object sender, FormClosingEventArgs e)
 		{
-			// Unless the owner is closing, the form is only hidden. This keeps the instance, its
-			// bound tables and its event subscriptions for the next time it is shown.
-			if (e.CloseReason != CloseReason.FormOwnerClosing)
+			// When the user closes it, the form is only hidden. This keeps the instance, its bound
+			// tables and its event subscriptions for the next time it is shown; an exit or shutdown
+			// closes it.
+			if (e.CloseReason == CloseReason.UserClosing)
 			{
 				e.Cancel = true;
 				Hide();

@@ -1,5 +1,6 @@
 using System;
 using System.Linq;
+using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
 using TalbeNia.Controller;
@@ -65,6 +66,16 @@ namespace TalbeNia.Tests
         public static byte[] Frame(byte sender, byte receiver, byte command, params byte[] data)
         {
             return CommunicationService.BuildFrame(sender, receiver, command, data);
+        }
+
+        /// <summary>
+        /// Whether the form cancels a close for this reason, as its FormClosing handler decides.
+        /// </summary>
+        public static bool CloseCancelled(Form form, CloseReason reason)
+        {
+            FormClosingEventArgs e = new FormClosingEventArgs(reason, false);
+            typeof(Form).GetMethod("OnFormClosing", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { e });
+            return e.Cancel;
         }
 
         public static void Receive(params byte[][] frames)

@@ -71,6 +71,10 @@ namespace TalbeNia.Tests
 
             using (ReportWizardDialog dialog = new ReportWizardDialog(data, true))
             {
+                // Closed by the user it is only hidden; an application exit closes it.
+                Assert.True(CloseCancelled(dialog, CloseReason.UserClosing));
+                Assert.False(CloseCancelled(dialog, CloseReason.ApplicationExitCall));
+
                 Assert.Equal(required, siteName.GetColumnError("Value"));
                 siteName.Value = "Plant 1";
                 Assert.Equal("", siteName.GetColumnError("Value"));
