@@ -107,12 +107,13 @@ namespace TalbeNia.View
         }
 
         /// <summary>
-        /// Closing hides the window and cancels the close, so the same instance and its selection
-        /// can be shown again. It is only really closed when its owner form closes.
+        /// Closing by the user hides the window and cancels the close, so the same instance and its
+        /// selection can be shown again. It is really closed when its owner form closes, and on an
+        /// exit or shutdown.
         /// </summary>
         private void RemoteControllerUI_FormClosing(object sender, FormClosingEventArgs e)
         {
-            if (e.CloseReason != CloseReason.FormOwnerClosing)
+            if (e.CloseReason == CloseReason.UserClosing)
             {
                 e.Cancel = true;
                 this.Hide();

@@ -1,6 +1,8 @@
 using System;
+using System.Windows.Forms;
 using TalbeNia.Controller;
 using Xunit;
+using static TalbeNia.Tests.Line;
 using Action = TalbeNia.View.Action;
 
 namespace TalbeNia.Tests
@@ -24,6 +26,17 @@ namespace TalbeNia.Tests
                 "32 D0 01 B0 12 00 00 84 00 01 00 00 F6 34",   // heat: D3 = 0x80 | 4; locked
                 "32 D0 02 B0 11 00 00 00 00 00 00 00 73 34",   // power off: D1 = 0
             }, frames);
+        }
+
+        [Fact]
+        public void TheRemoteIsHiddenWhenTheUserClosesItAndClosedOnExit()
+        {
+            StartServices();
+            using (TalbeNia.View.RemoconView view = new TalbeNia.View.RemoconView(new RemoconController()))
+            {
+                Assert.True(CloseCancelled(view, CloseReason.UserClosing));
+                Assert.False(CloseCancelled(view, CloseReason.ApplicationExitCall));
+            }
         }
 
         private static string Hex(byte[] frame)
