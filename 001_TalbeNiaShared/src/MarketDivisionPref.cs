@@ -111,7 +111,7 @@ namespace TalbeNia.Shared
                 valueNode = thisNavigator.SelectSingleNode("child::String[not(@Language)]");
             }
 
-            return valueNode.Value;
+            return valueNode == null ? string.Empty : valueNode.Value;
         }
     }
 }
