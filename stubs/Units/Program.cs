@@ -95,7 +95,7 @@ namespace TalbeNia.Units
             string rulePath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Projects/RuleScript/ProtocolRule.xml");
             if (!File.Exists(rulePath))
             {
-                rulePath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../001_TalbeNiaShared/Data/Projects/RuleScript/ProtocolRule.xml");
+                rulePath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../TalbeNia.Shared/Data/Projects/RuleScript/ProtocolRule.xml");
             }
             byte outdoor = 0xC8;
             byte[] indoor = { 0x00, 0x01, 0x02 };
