@@ -23,8 +23,8 @@ namespace TalbeNia.Shared
             // Column names look like "<keyword>1<language>". The text before the first '1' is the
             // keyword, and the text after it, up to any further '1' or to the end, is the
             // language. A name without '1' gives an empty keyword.
-            string kewordName = GetTokenizedString(custom.LocalName);
-            string languageName = custom.LocalName.Remove(0, kewordName.Length + 1);
+            string keywordName = GetTokenizedString(custom.LocalName);
+            string languageName = custom.LocalName.Remove(0, keywordName.Length + 1);
             if (languageName.Contains("1")) languageName = GetTokenizedString(languageName);
 
             // Lower-case column names are mapped back to the "zh-CHS" culture name so the table
@@ -32,13 +32,13 @@ namespace TalbeNia.Shared
             if (languageName == "zh-chs")
                 languageName = "zh-CHS";
 
-            if (kewordName == "key" && languageName == "name")
+            if (keywordName == "key" && languageName == "name")
             {
                 // The key cell must be visited before the language cells of the same row. Each
                 // language value is stored under the last key seen.
                 _currentNameValue = custom.Value;
             }
-            else if (kewordName == "language")
+            else if (keywordName == "language")
             {
                
 
@@ -78,22 +78,22 @@ namespace TalbeNia.Shared
             }
         }
 
-        private DataTable CreateLocaleTable(string keywordValue)
+        private DataTable CreateLocaleTable(string languageName)
         {
-            var table = new DataTable(_sheetName + "-" + keywordValue);
+            var table = new DataTable(_sheetName + "-" + languageName);
             table.Columns.Add("Key", typeof(string));
             table.Columns.Add("Value", typeof(string));
 
             return table;
         }
 
-        private string GetTokenizedString(string p)
+        private string GetTokenizedString(string text)
         {
-            int index = p.IndexOf("1");
+            int index = text.IndexOf("1");
             if (index < 0)
                 return string.Empty;
 
-            return p.Substring(0, index);
+            return text.Substring(0, index);
         }
     }
 #pragma warning restore 1591
