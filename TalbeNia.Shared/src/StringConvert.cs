@@ -55,10 +55,10 @@ namespace TalbeNia.Shared
         {
             char[] chars = numberString.ToCharArray();
 
-            foreach (char chcha in chars)
+            foreach (char c in chars)
             {
                 // An empty string has no chars to reject, so it returns true.
-                if (char.IsDigit(chcha) == false)
+                if (char.IsDigit(c) == false)
                     return false;
             }
 
