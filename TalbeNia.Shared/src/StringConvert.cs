@@ -32,7 +32,6 @@ namespace TalbeNia.Shared
         /// <returns>문자열에 대한 바이트배열</returns>
         public static byte[] str2bytes(String byteData)
         {
-            ASCIIEncoding enc = new ASCIIEncoding();
             // Encoding.Default is the system ANSI code page, so non-ASCII characters give
             // code-page bytes rather than ASCII '?'.
             return Encoding.Default.GetBytes(byteData);
@@ -46,7 +45,7 @@ namespace TalbeNia.Shared
                 int tmp = c;
                 // Each UTF-16 char value is printed as at least two hex digits. A char above 0xFF
                 // yields more digits, so the output length is not always 2 per char.
-                hex += String.Format("{0:x2}", (uint)System.Convert.ToUInt32(tmp.ToString()));
+                hex += String.Format("{0:x2}", System.Convert.ToUInt32(tmp.ToString()));
             }
             return hex;
         }
