@@ -1352,10 +1352,10 @@ namespace TalbeNia.Shared
             //file name setting
             string strYear = DateTime.Now.Year.ToString();
             // This is the month, zero-padded to two digits, for example 3 becomes "03".
-            string strDay = string.Format("{0,2:D2}", DateTime.Now.Month);
+            string strMonth = string.Format("{0,2:D2}", DateTime.Now.Month);
             // This is the day, zero-padded to two digits.
-            string strTime = string.Format("{0,2:D2}", DateTime.Now.Day);
-            string strDateStamp = strYear + strDay + strTime;
+            string strDay = string.Format("{0,2:D2}", DateTime.Now.Day);
+            string strDateStamp = strYear + strMonth + strDay;
             // Hour, minute and second, each zero-padded and written without separators.
             string strDateTime = string.Format("{0,2:D2}{1,2:D2}{2,2:D2}", DateTime.Now.Hour, DateTime.Now.Minute, DateTime.Now.Second);
 
