@@ -846,14 +846,14 @@ namespace TalbeNia.Shared
         {
             // The time stamp is concatenated before string.Format is called, so the whole text is
             // used as the format string.
-            string str = string.Format("RCV/" + e.TimeStamp.ToString("HH:mm:ss.ff") + "/\t");
+            string prefix = string.Format("RCV/" + e.TimeStamp.ToString("HH:mm:ss.ff") + "/\t");
             // e.Data is read before the writer null check. A null data array therefore throws even
             // when no file is open.
-            string str1 = ByteUtility.ToString(e.Data, e.Data.Length, " ");
+            string bytesText = ByteUtility.ToString(e.Data, e.Data.Length, " ");
 
             if (_rawdataWriter != null)
             {
-                _rawdataWriter.WriteLine(str + str1);
+                _rawdataWriter.WriteLine(prefix + bytesText);
                 _rawdataWriter.Flush();
             }
         }
