@@ -392,36 +392,35 @@ namespace TalbeNia.Shared
 
         /// <summary>
         /// Writes the group-band row above the DVM S column names. Each group label sits in the
-        /// first cell of its block, and empty quoted cells pad out the rest of the block. The
-        /// parameter hides the field of the same name, so everything goes to the writer that is
-        /// passed in.
+        /// first cell of its block, and empty quoted cells pad out the rest of the block.
+        /// Everything goes to the writer that is passed in.
         /// </summary>
-        private void WriteDVMsLabels(StreamWriter _excelWriter)
+        private void WriteDVMsLabels(StreamWriter writer)
         {
             //Outdoor Info 칸 건너뜀
-            _excelWriter.Write("\"\",\"\",\"\",\"\",\"\",");
+            writer.Write("\"\",\"\",\"\",\"\",\"\",");
 
-            _excelWriter.Write("[Unit1]");
+            writer.Write("[Unit1]");
             // Each unit label is followed by 40 empty cells, so a unit block in this row is 41
             // cells wide, one unit's column count.
             for (int i = 1; i < 41; i++)
             {
-                _excelWriter.Write(",\"\"");
+                writer.Write(",\"\"");
             }
-            _excelWriter.Write(",[Unit2]");
+            writer.Write(",[Unit2]");
             for (int i = 1; i < 41; i++)
             {
-                _excelWriter.Write(",\"\"");
+                writer.Write(",\"\"");
             }
-            _excelWriter.Write(",[Unit3]");
+            writer.Write(",[Unit3]");
             for (int i = 1; i < 41; i++)
             {
-                _excelWriter.Write(",\"\"");
+                writer.Write(",\"\"");
             }
-            _excelWriter.Write(",[Unit4]");
+            writer.Write(",[Unit4]");
             for (int i = 1; i < 41; i++)
             {
-                _excelWriter.Write(",\"\"");
+                writer.Write(",\"\"");
             }
             
 
@@ -431,17 +430,17 @@ namespace TalbeNia.Shared
                 // Indices start at 0 here, so the labels read IDU0 to IDU63. This is the same
                 // numbering as the EPIn keys.
                 string label = ",[IDU" + i.ToString() + "]";
-                _excelWriter.Write(label);
+                writer.Write(label);
                 // The label cell plus 3 empty cells spans the 4 columns of one indoor unit.
-                _excelWriter.Write(",\"\",\"\",\"\"");
+                writer.Write(",\"\",\"\",\"\"");
             }
             //DVM S / MCU Temperature
             for (int i = 0; i < 16; i++)
             {
                 string label = ",[MCU" + i.ToString() + "]";
-                _excelWriter.Write(label);
+                writer.Write(label);
                 // The label cell plus 2 empty cells spans the 3 columns of one MCU.
-                _excelWriter.Write(",\"\",\"\"");
+                writer.Write(",\"\",\"\"");
             }
         }
 
