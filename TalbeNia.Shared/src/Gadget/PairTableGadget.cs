@@ -55,14 +55,14 @@ namespace TalbeNia.Shared.Gadget
                 }
 
                 // ColumnInfo를 파싱합니다.
-                XPathNodeIterator Rows = _parser.Select("./ns:PairRow");
+                XPathNodeIterator rowNodes = _parser.Select("./ns:PairRow");
                 int currentRowIndex = 0;
 
-                foreach (XPathNavigator RowNav in Rows)
+                foreach (XPathNavigator rowNav in rowNodes)
                 {
                     // Moving the parser's navigator makes the relative "./ns:" queries below
                     // resolve against this row.
-                    _parser.CurrentNavigator = RowNav;
+                    _parser.CurrentNavigator = rowNav;
 
                     // Column 이름을 얻습니다.
                     XPathNodeIterator name = _parser.Select("./ns:Name");
@@ -74,7 +74,7 @@ namespace TalbeNia.Shared.Gadget
                     ColumnInfo columnInfo = new ColumnInfo(columnName);
 
                     // metric
-                    string metricVisibility = RowNav.GetAttribute("DisplayValueMetric", "");
+                    string metricVisibility = rowNav.GetAttribute("DisplayValueMetric", "");
                     if (metricVisibility != string.Empty)
                     {
                         columnInfo.IsMetricShowed = Convert.ToBoolean(metricVisibility);
@@ -87,7 +87,7 @@ namespace TalbeNia.Shared.Gadget
                     }
 
                     // ProtocolID
-                    columnInfo.ProtocolID = RowNav.GetAttribute("ProtocolID", "");
+                    columnInfo.ProtocolID = rowNav.GetAttribute("ProtocolID", "");
 
                     // Type
                     name = _parser.Select("./ns:Value/ns:MultiValue");
