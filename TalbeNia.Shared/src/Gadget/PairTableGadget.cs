@@ -65,10 +65,10 @@ namespace TalbeNia.Shared.Gadget
                     _parser.CurrentNavigator = rowNav;
 
                     // Column 이름을 얻습니다.
-                    XPathNodeIterator name = _parser.Select("./ns:Name");
+                    XPathNodeIterator nodes = _parser.Select("./ns:Name");
                     // Assumes every PairRow has a Name element; MoveNext is not checked.
-                    name.MoveNext();
-                    string columnName = DisplayRuleParser.GetLocalizedValueFromNameElement(name.Current, _parser.CurrentMetric);
+                    nodes.MoveNext();
+                    string columnName = DisplayRuleParser.GetLocalizedValueFromNameElement(nodes.Current, _parser.CurrentMetric);
 
                     // 한 Column을 만들어 줍니다.
                     ColumnInfo columnInfo = new ColumnInfo(columnName);
@@ -90,18 +90,18 @@ namespace TalbeNia.Shared.Gadget
                     columnInfo.ProtocolID = rowNav.GetAttribute("ProtocolID", "");
 
                     // Type
-                    name = _parser.Select("./ns:Value/ns:MultiValue");
-                    if (name.Count > 0)
+                    nodes = _parser.Select("./ns:Value/ns:MultiValue");
+                    if (nodes.Count > 0)
                     {
-                        name.MoveNext();
-                        columnInfo.MultiValue = Convert.ToInt16(name.Current.Value);
+                        nodes.MoveNext();
+                        columnInfo.MultiValue = Convert.ToInt16(nodes.Current.Value);
                     }
 
-                    name = _parser.Select("./ns:Value/ns:Type");
-                    if (name.Count > 0)
+                    nodes = _parser.Select("./ns:Value/ns:Type");
+                    if (nodes.Count > 0)
                     {
-                        name.MoveNext();
-                        columnInfo.Type = name.Current.Value;
+                        nodes.MoveNext();
+                        columnInfo.Type = nodes.Current.Value;
                     }
 
                     // Every pair becomes one column in the single data row, so a 2-column rule
