@@ -85,20 +85,20 @@ namespace TalbeNia.Shared.Gadget
         {
             DisplayKEY displayID = GetDisplayID(deviceAddress, thisColumn);
 
-            GadgetEntity myUI = new GadgetEntity(displayID, _thisMetric, thisColumn.IsMetricShowed);
-            myUI.Address = deviceAddress;
-            _dataSourceTable.Rows[rowIndex][columnIndex] = myUI;
+            GadgetEntity entity = new GadgetEntity(displayID, _thisMetric, thisColumn.IsMetricShowed);
+            entity.Address = deviceAddress;
+            _dataSourceTable.Rows[rowIndex][columnIndex] = entity;
 
-            myUI.Name = thisColumn.Name;
-            myUI.ReferenceRow = _dataSourceTable.Rows[rowIndex];
-            myUI.ReferenceColumnIndex = columnIndex;
-            myUI.FlagValueShowMax = thisColumn.MultiValue;
-            myUI.Type = MeasureConverter.ConvertToValueType(thisColumn.Type);
+            entity.Name = thisColumn.Name;
+            entity.ReferenceRow = _dataSourceTable.Rows[rowIndex];
+            entity.ReferenceColumnIndex = columnIndex;
+            entity.FlagValueShowMax = thisColumn.MultiValue;
+            entity.Type = MeasureConverter.ConvertToValueType(thisColumn.Type);
 
             if (!_valueDictionary.ContainsKey(displayID))
             {
-                _valueDictionary.Add(displayID, myUI);
-                OnGadgetValueEntityAddedEvent(myUI);
+                _valueDictionary.Add(displayID, entity);
+                OnGadgetValueEntityAddedEvent(entity);
             }
         }
 
