@@ -97,7 +97,7 @@ namespace TalbeNia.Shared
             }
         }
 
-        public static void SetLocateRegistry(string keyName, CultureInfo thisLocale)
+        public static void SetLocaleRegistry(string keyName, CultureInfo thisLocale)
         {
             if (keyName != null)
             {

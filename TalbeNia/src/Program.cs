@@ -22,7 +22,7 @@ namespace TalbeNia.Controller
             CultureInfo ci = ConfigurationRegistry.GetLocaleRegistry("Software\\S-NET pro\\Locale");
             if(ci == null)
             {
-                ConfigurationRegistry.SetLocateRegistry("Software\\S-NET pro\\Locale", Thread.CurrentThread.CurrentCulture);
+                ConfigurationRegistry.SetLocaleRegistry("Software\\S-NET pro\\Locale", Thread.CurrentThread.CurrentCulture);
                 // On first run the stored value is the current culture itself, so the UI culture
                 // needs no change.
                 ci = Thread.CurrentThread.CurrentCulture;;

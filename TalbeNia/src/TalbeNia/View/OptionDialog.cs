@@ -157,7 +157,7 @@ namespace TalbeNia.View
             }
             if (_languageBox.SelectedItem != null && (string)_languageBox.SelectedItem != _language)
             {
-                ConfigurationRegistry.SetLocateRegistry(ConfigurationRegistry.regRootName + "\\" + ConfigurationRegistry.regLocale,
+                ConfigurationRegistry.SetLocaleRegistry(ConfigurationRegistry.regRootName + "\\" + ConfigurationRegistry.regLocale,
                     new CultureInfo((string)_languageBox.SelectedItem));
                 mustRestart = true;
             }
