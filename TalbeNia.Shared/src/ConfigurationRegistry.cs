@@ -53,8 +53,7 @@ namespace TalbeNia.Shared
 
                     foreach(RecentlyUsedFileInfo recent in recentlyUsedList)
                     {
-                        RecentlyUsedFileInfo compareTarget = recent;
-                        if(compareTarget.FileName == value)
+                        if(recent.FileName == value)
                         {
                             exist = true;
                             break;
