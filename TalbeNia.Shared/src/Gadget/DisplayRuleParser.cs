@@ -146,7 +146,6 @@ namespace TalbeNia.Shared.Gadget
             // iterator.
             foreach (XPathNavigator gadgetNode in gadgetNodes)
             {
-                string gadgetName = gadgetNode.Name;
                 GadgetBase gadget = null;
                 _currentNavigator = gadgetNode;
                 switch (gadgetNode.Name)
