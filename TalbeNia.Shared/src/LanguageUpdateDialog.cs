@@ -83,7 +83,6 @@ namespace TalbeNia.Shared
                 ListQuery query = new ListQuery(listQueryUrl.HRef.Content);
                 ListFeed listFeed = service.Query(query);
 
-                AtomEntryCollection entryCollection = listFeed.Entries;
                 int rowIndex = 0;
                 foreach (AtomEntry entry in listFeed.Entries)
                 {
