@@ -89,9 +89,9 @@ namespace TalbeNia.Shared
                     ListEntry row = entry as ListEntry;
                     if (row != null)
                     {
-                        foreach (ListEntry.Custom element2 in row.Elements)
+                        foreach (ListEntry.Custom cell in row.Elements)
                         {
-                            parser.Parse(element2, rowIndex);
+                            parser.Parse(cell, rowIndex);
                         }
                     }
                     rowIndex++;
