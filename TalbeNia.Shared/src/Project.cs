@@ -74,10 +74,10 @@ namespace TalbeNia.Shared
         /// <summary>
         /// Project 정보 Parser
         /// </summary>
-        /// <param name="curentDirectory">현재 지역 디렉토리</param>
+        /// <param name="currentDirectory">현재 지역 디렉토리</param>
         /// <param name="filePath">파일 경로</param>
         /// <returns>프로젝트 정보</returns>
-        public static Project Parse(string curentDirectory, string filePath)
+        public static Project Parse(string currentDirectory, string filePath)
         {
             XPathDocument document;
             // The whole file is read into the document, and the reader is closed at once.
@@ -122,11 +122,11 @@ namespace TalbeNia.Shared
             // Paths are joined by plain concatenation, so the directory must end with a separator
             // or the rule path must start with one.
             project.DisplayRulePath =
-                curentDirectory + navigator.SelectSingleNode("Project/DisplayRulePath").Value;
+                currentDirectory + navigator.SelectSingleNode("Project/DisplayRulePath").Value;
             project.ProtocolRulePath =
-                curentDirectory + navigator.SelectSingleNode("Project/ProtocolRulePath").Value;
+                currentDirectory + navigator.SelectSingleNode("Project/ProtocolRulePath").Value;
             project.MasterLayOutPath =
-                curentDirectory + navigator.SelectSingleNode("Project/MasterLayOutPath").Value;
+                currentDirectory + navigator.SelectSingleNode("Project/MasterLayOutPath").Value;
 
             // TestRun 지원 여부
             XPathNodeIterator testRunNi = navigator.Select("Project/TestRunSupport");
