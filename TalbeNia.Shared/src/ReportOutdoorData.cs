@@ -76,14 +76,14 @@ namespace TalbeNia.Shared
         private void SetSwitchData(string key, string value)
         {
             int startSwitchNumber = 5;
-            int value_K = ExtractSwitchNumber(key);
+            int switchNumber = ExtractSwitchNumber(key);
 
-            if (value_K == -1)
+            if (switchNumber == -1)
             {
                 return;
             }
 
-            int idx = value_K - startSwitchNumber;
+            int idx = switchNumber - startSwitchNumber;
             _switches[idx] = Convert.ToBoolean(Convert.ToInt32(value));
 
             string switchValue = GetSwitchData();
