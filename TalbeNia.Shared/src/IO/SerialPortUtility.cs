@@ -32,8 +32,8 @@ namespace TalbeNia.Shared.IO
             {
                 ArrayList sortedPort = new ArrayList();
                     
-                foreach (string port_name in totalPorts)
-                    sortedPort.Add(port_name);
+                foreach (string portName in totalPorts)
+                    sortedPort.Add(portName);
                 
                 sortedPort.Sort();
                 String[] localSortedPorts = (string[])sortedPort.ToArray(typeof(string));
