@@ -312,7 +312,7 @@ namespace TalbeNia.Service
                         // part; any other activator makes every gadget selectable.
                         if (selectionActivator == SelectionActivator.Excel)
                         {                            
-                            if (g.IsGridExportSeletable)
+                            if (g.IsGridExportSelectable)
                             {
                                 g.SetGadgetEntitySelectable(securityClass, selectedEntities);
                             }
@@ -399,7 +399,7 @@ namespace TalbeNia.Service
                 if(frame is GadgetFrame)
                     foreach(GadgetBase container in (frame as GadgetFrame).ChildGadgets)
                     {
-                        if (container is TableGadgetBase && container.IsGridExportSeletable)
+                        if (container is TableGadgetBase && container.IsGridExportSelectable)
                             foreach (GadgetEntity entity in container.GadgetEntities)
                                 if (entity.Address == deviceAddress)
                                     entities.Add(entity);

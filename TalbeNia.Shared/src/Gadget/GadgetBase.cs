@@ -33,7 +33,7 @@ namespace TalbeNia.Shared.Gadget
 			get { return _valueDictionary.Values; }
         }
         
-        public bool IsGridExportSeletable
+        public bool IsGridExportSelectable
         {
             get { return _isGridExportSelectable; }
         }
