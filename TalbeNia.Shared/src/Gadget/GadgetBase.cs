@@ -326,7 +326,7 @@ namespace TalbeNia.Shared.Gadget
             }
 
             // Exactly one valid address fixes the device address to it; two or more leave it at -1
-            // so the address does not change when a new period starts, as the existing note says.
+            // so the address does not change when a new period starts.
             // With no DeviceRange attribute the address keeps its default of -1.
             if (_validDeviceAddressRange.Count > 0)
             {
