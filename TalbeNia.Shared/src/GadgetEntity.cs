@@ -244,11 +244,11 @@ namespace TalbeNia.Shared
         /// <summary>
         /// Data Entityp터 받은 Data로 값을 업데이트합니다.
         /// </summary>
-        /// <param name="_dataEntity">Data Entity</param>
-        private void Update(DataEntity _dataEntity)
+        /// <param name="dataEntity">Data Entity</param>
+        private void Update(DataEntity dataEntity)
         {
             // Missing data shows "-"; the row and listeners are told as for any value.
-            if (_dataEntity.Data == null)
+            if (dataEntity.Data == null)
             {
                 _value = null;
                 _valueForDisplay = "-";
@@ -260,44 +260,44 @@ namespace TalbeNia.Shared
                     switch (_style)
                     {
                         case GagetEntityStyle.Ox:
-                            if (_dataEntity.Type != DataEntityType.BOOL)
+                            if (dataEntity.Type != DataEntityType.BOOL)
                             {
                                 // Thrown only to reach the catch below, which logs the style
                                 // mismatch and leaves the previous value.
                                 throw new ApplicationException();
                             }
-                            _value = Convert.ToBoolean(_dataEntity.Data);
-                            _valueForDisplay = Convert.ToBoolean(_dataEntity.Data) ? "O" : "X";
+                            _value = Convert.ToBoolean(dataEntity.Data);
+                            _valueForDisplay = Convert.ToBoolean(dataEntity.Data) ? "O" : "X";
                             break;
                         case GagetEntityStyle.Hex:
-                            _value = Convert.ToInt32(_dataEntity.Data);
+                            _value = Convert.ToInt32(dataEntity.Data);
                             // Lowercase hex with no padding, e.g. 255 gives "ff".
                             _valueForDisplay = Convert.ToString(Convert.ToInt32(_value), 16);
                             break;
                         case GagetEntityStyle.Lamp:
-                            if (_dataEntity.Type != DataEntityType.BOOL)
+                            if (dataEntity.Type != DataEntityType.BOOL)
                             {
                                 throw new ApplicationException();
                             }
                             // Shared image instances get Tag set to this entity, so the last
                             // updated entity owns each image's Tag.
-                            if (Convert.ToBoolean(_dataEntity.Data)) _value = GadgetImages.ledon;
+                            if (Convert.ToBoolean(dataEntity.Data)) _value = GadgetImages.ledon;
                             else _value = GadgetImages.ledoff;
                             (_value as Bitmap).Tag = this;
-                            _valueForDisplay = Convert.ToBoolean(_dataEntity.Data) ? "On" : "Off";
+                            _valueForDisplay = Convert.ToBoolean(dataEntity.Data) ? "On" : "Off";
                             break;
                         case GagetEntityStyle.Switch:
-                            if (Convert.ToBoolean(_dataEntity.Data)) _value = GadgetImages.switchon;
+                            if (Convert.ToBoolean(dataEntity.Data)) _value = GadgetImages.switchon;
                             else _value = GadgetImages.switchoff;
                             (_value as Bitmap).Tag = this;
-                            _valueForDisplay = Convert.ToBoolean(_dataEntity.Data) ? "On" : "Off";
+                            _valueForDisplay = Convert.ToBoolean(dataEntity.Data) ? "On" : "Off";
                             break;
                         default:
                             // Integer data gets the unit with no space, while doubles below get a
                             // space.
-                            if (_dataEntity.Data is int)
+                            if (dataEntity.Data is int)
                             {
-                                _value = ToUserMetric(Convert.ToDouble(_dataEntity.PresentData));
+                                _value = ToUserMetric(Convert.ToDouble(dataEntity.PresentData));
                                 _valueForDisplay = _value.ToString();
 
                                 if (_isMetricShowed)
@@ -318,9 +318,9 @@ namespace TalbeNia.Shared
                                     }
                                 }
                             }
-                            else if (_dataEntity.Data is double)
+                            else if (dataEntity.Data is double)
                             {
-                                _value = ToUserMetric(Convert.ToDouble(_dataEntity.PresentData));
+                                _value = ToUserMetric(Convert.ToDouble(dataEntity.PresentData));
                                 // One decimal, halves away from zero: 2.25 gives 2.3, and "0.#"
                                 // shows 3.0 as "3".
                                 _value = Math.Round((double)_value, 1, MidpointRounding.AwayFromZero);
@@ -344,11 +344,11 @@ namespace TalbeNia.Shared
                             }
                             else
                             {
-                                if (_dataEntity.Type == DataEntityType.MASK &&
+                                if (dataEntity.Type == DataEntityType.MASK &&
                                     _flagValueShowMax > 0 &&
-                                    string.IsNullOrEmpty(_dataEntity.Data as string) == false)
+                                    string.IsNullOrEmpty(dataEntity.Data as string) == false)
                                 {
-                                    string str = Convert.ToString(_dataEntity.Data);
+                                    string str = Convert.ToString(dataEntity.Data);
 
                                     int maxPos = 0;
                                     for (int i = 0; i < _flagValueShowMax; i++)
@@ -366,7 +366,7 @@ namespace TalbeNia.Shared
                                 }
                                 else
                                 {
-                                    _value = _dataEntity.Data;
+                                    _value = dataEntity.Data;
                                 }
 
                                 _valueForDisplay = _value.ToString();
