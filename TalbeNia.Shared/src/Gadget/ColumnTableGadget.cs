@@ -58,12 +58,12 @@ namespace TalbeNia.Shared.Gadget
 				// column afterwards.
 				_parser.CurrentNavigator = column;
 
-				System.Xml.XPath.XPathNodeIterator nameNodes = _parser.Select("./ns:Name");
+				System.Xml.XPath.XPathNodeIterator nodes = _parser.Select("./ns:Name");
 				// Assumes every Column has a Name child. Without one, Current is not moved onto a
 				// Name node.
-				nameNodes.MoveNext();
+				nodes.MoveNext();
 
-				string columnName = DisplayRuleParser.GetLocalizedValueFromNameElement(nameNodes.Current, _parser.CurrentMetric);
+				string columnName = DisplayRuleParser.GetLocalizedValueFromNameElement(nodes.Current, _parser.CurrentMetric);
 				ColumnInfo columnInfo = new ColumnInfo(columnName);
 
 				string useMetricString = column.GetAttribute("DisplayValueMetric", "");
@@ -79,18 +79,18 @@ namespace TalbeNia.Shared.Gadget
 				}
 				columnInfo.ProtocolID = column.GetAttribute("ProtocolID", "");
 
-				nameNodes = _parser.Select("./ns:Value/ns:MultiValue");
-				if (nameNodes.Count > 0)
+				nodes = _parser.Select("./ns:Value/ns:MultiValue");
+				if (nodes.Count > 0)
 				{
-					nameNodes.MoveNext();
-					columnInfo.MultiValue = System.Convert.ToInt16(nameNodes.Current.Value);
+					nodes.MoveNext();
+					columnInfo.MultiValue = System.Convert.ToInt16(nodes.Current.Value);
 				}
 
-				nameNodes = _parser.Select("./ns:Value/ns:Type");
-				if (nameNodes.Count > 0)
+				nodes = _parser.Select("./ns:Value/ns:Type");
+				if (nodes.Count > 0)
 				{
-					nameNodes.MoveNext();
-					columnInfo.Type = nameNodes.Current.Value;	// Hex, Lamp, OX
+					nodes.MoveNext();
+					columnInfo.Type = nodes.Current.Value;	// Hex, Lamp, OX
 				}
 
 				// OriginalX counts only rule columns, so it is one less than the column's position
