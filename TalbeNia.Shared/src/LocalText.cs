@@ -148,8 +148,7 @@ namespace TalbeNia.Shared
             // Takes the text after the first '-' and drops the five characters of ".lang":
             // ".\Application-ko-KR.lang" gives "ko-KR". A '-' earlier in the path would shift the
             // start.
-            string cultureSymbol = thisPath.Substring( startIndex, thisPath.Length - startIndex - 5);
-            return cultureSymbol;
+            return thisPath.Substring( startIndex, thisPath.Length - startIndex - 5);
         }
 
         /// <summary>
