@@ -28,13 +28,13 @@ namespace TalbeNia.Shared
         /// <summary>
         /// 문자열을 바이트 코드로 변환
         /// </summary>
-        /// <param name="byteData">변환하고자하는 문자열</param>
+        /// <param name="text">변환하고자하는 문자열</param>
         /// <returns>문자열에 대한 바이트배열</returns>
-        public static byte[] str2bytes(String byteData)
+        public static byte[] str2bytes(String text)
         {
             // Encoding.Default is the system ANSI code page, so non-ASCII characters give
             // code-page bytes rather than ASCII '?'.
-            return Encoding.Default.GetBytes(byteData);
+            return Encoding.Default.GetBytes(text);
         }
 
         public static string ConvertToHex(string asciiString)
