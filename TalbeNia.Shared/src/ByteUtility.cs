@@ -59,17 +59,17 @@ namespace TalbeNia.Shared
         {
             dataContent = dataContent.Trim();
 
-            string[] temp = dataContent.Split(new char[] { ' ', '\t' });
+            string[] tokens = dataContent.Split(new char[] { ' ', '\t' });
 
             List<byte> result = new List<byte>();
 
-            foreach (string str in temp)
+            foreach (string token in tokens)
             {
                 // Tokens that are not exactly two characters are skipped, including empty tokens
                 // from repeated spaces: "1 03" gives {0x03}.
-                if (str.Length == 2)
+                if (token.Length == 2)
                 {
-                    byte data = byte.Parse(str, System.Globalization.NumberStyles.HexNumber);
+                    byte data = byte.Parse(token, System.Globalization.NumberStyles.HexNumber);
 
                     result.Add(data);
                 }
