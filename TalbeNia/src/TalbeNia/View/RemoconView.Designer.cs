@@ -490,7 +490,7 @@ namespace TalbeNia.View
             this.MaximizeBox = false;
             this.MinimizeBox = false;
             this.Name = "RemoconView";
-            this.FormClosing += new System.Windows.Forms.FormClosingEventHandler(this.RemoteControllerUI_FormClosing);
+            this.FormClosing += new System.Windows.Forms.FormClosingEventHandler(this.RemoconView_FormClosing);
             this.Load += new System.EventHandler(this.RemoconView_Load);
             this._uiOpModeGroup.ResumeLayout(false);
             this._uiFanSpeedGroup.ResumeLayout(false);

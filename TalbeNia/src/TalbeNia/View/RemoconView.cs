@@ -111,7 +111,7 @@ namespace TalbeNia.View
         /// selection can be shown again. It is really closed when its owner form closes, and on an
         /// exit or shutdown.
         /// </summary>
-        private void RemoteControllerUI_FormClosing(object sender, FormClosingEventArgs e)
+        private void RemoconView_FormClosing(object sender, FormClosingEventArgs e)
         {
             if (e.CloseReason == CloseReason.UserClosing)
             {
