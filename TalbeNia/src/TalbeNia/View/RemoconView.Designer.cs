@@ -57,7 +57,7 @@ namespace TalbeNia.View
             this.CheckBox_AllSelect = new System.Windows.Forms.CheckBox();
             this._uiOnButton = new Infragistics.Win.Misc.UltraButton();
             this._uiOffButton = new Infragistics.Win.Misc.UltraButton();
-            this.groupBox4 = new System.Windows.Forms.GroupBox();
+            this._uiVentGroup = new System.Windows.Forms.GroupBox();
             this._uiOperAutoVentButton = new Infragistics.Win.Misc.UltraButton();
             this._uiOperSleepButton = new Infragistics.Win.Misc.UltraButton();
             this._uiOperAirFreshButton = new Infragistics.Win.Misc.UltraButton();
@@ -77,7 +77,7 @@ namespace TalbeNia.View
             this._uiOpModeGroup.SuspendLayout();
             this._uiFanSpeedGroup.SuspendLayout();
             this._uiSetTempGroup.SuspendLayout();
-            this.groupBox4.SuspendLayout();
+            this._uiVentGroup.SuspendLayout();
             this._uiHydroGroup.SuspendLayout();
             this._uiWaterOpGroup.SuspendLayout();
             this.SuspendLayout();
@@ -287,16 +287,16 @@ namespace TalbeNia.View
             this._uiOffButton.UseOsThemes = Infragistics.Win.DefaultableBoolean.False;
             this._uiOffButton.Click += new System.EventHandler(this.ControlButton_Click);
             // 
-            // groupBox4
+            // _uiVentGroup
             // 
-            this.groupBox4.Controls.Add(this._uiOperAutoVentButton);
-            this.groupBox4.Controls.Add(this._uiOperSleepButton);
-            this.groupBox4.Controls.Add(this._uiOperAirFreshButton);
-            this.groupBox4.Controls.Add(this._uiOperExchangeVentButton);
-            this.groupBox4.Controls.Add(this._uiOperNormalVentButton);
-            resources.ApplyResources(this.groupBox4, "groupBox4");
-            this.groupBox4.Name = "groupBox4";
-            this.groupBox4.TabStop = false;
+            this._uiVentGroup.Controls.Add(this._uiOperAutoVentButton);
+            this._uiVentGroup.Controls.Add(this._uiOperSleepButton);
+            this._uiVentGroup.Controls.Add(this._uiOperAirFreshButton);
+            this._uiVentGroup.Controls.Add(this._uiOperExchangeVentButton);
+            this._uiVentGroup.Controls.Add(this._uiOperNormalVentButton);
+            resources.ApplyResources(this._uiVentGroup, "_uiVentGroup");
+            this._uiVentGroup.Name = "_uiVentGroup";
+            this._uiVentGroup.TabStop = false;
             // 
             // _uiOperAutoVentButton
             // 
@@ -477,7 +477,7 @@ namespace TalbeNia.View
             this.Controls.Add(this._uiWaterOffButton);
             this.Controls.Add(this._uiWaterOnButton);
             this.Controls.Add(this._uiHydroGroup);
-            this.Controls.Add(this.groupBox4);
+            this.Controls.Add(this._uiVentGroup);
             this.Controls.Add(this._uiOffButton);
             this.Controls.Add(this._uiOnButton);
             this.Controls.Add(this.CheckBox_AllSelect);
@@ -495,7 +495,7 @@ namespace TalbeNia.View
             this._uiOpModeGroup.ResumeLayout(false);
             this._uiFanSpeedGroup.ResumeLayout(false);
             this._uiSetTempGroup.ResumeLayout(false);
-            this.groupBox4.ResumeLayout(false);
+            this._uiVentGroup.ResumeLayout(false);
             this._uiHydroGroup.ResumeLayout(false);
             this._uiWaterOpGroup.ResumeLayout(false);
             this.ResumeLayout(false);
@@ -525,7 +525,7 @@ namespace TalbeNia.View
         private System.Windows.Forms.CheckBox CheckBox_AllSelect;
         private Infragistics.Win.Misc.UltraButton _uiOnButton;
         private Infragistics.Win.Misc.UltraButton _uiOffButton;
-        private System.Windows.Forms.GroupBox groupBox4;
+        private System.Windows.Forms.GroupBox _uiVentGroup;
         private Infragistics.Win.Misc.UltraButton _uiOperAutoVentButton;
         private Infragistics.Win.Misc.UltraButton _uiOperSleepButton;
         private Infragistics.Win.Misc.UltraButton _uiOperAirFreshButton;
