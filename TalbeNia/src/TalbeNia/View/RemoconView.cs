@@ -560,34 +560,34 @@ namespace TalbeNia.View
             if (this._seletectDevice.Count > 0)
             {
                 string selectedKey = (string)this._seletectDevice[0];
-                TalbeNia.Shared.DeviceUnit item = this._remoconController.GetDevice(int.Parse(selectedKey));
+                TalbeNia.Shared.DeviceUnit unit = this._remoconController.GetDevice(int.Parse(selectedKey));
 
                 bool isOn = false;
-                if (item.DataEntities.ContainsKey("CK0001"))
+                if (unit.DataEntities.ContainsKey("CK0001"))
                 {
-                    isOn = Convert.ToBoolean(item.DataEntities["CK0001"].NumericValue);
+                    isOn = Convert.ToBoolean(unit.DataEntities["CK0001"].NumericValue);
                 }
 
                 // Defaults to AUTO when no mode entry reads 1. The checks run in a fixed order, so
                 // if several entries read 1, the first match in this chain wins.
                 Operation mode = Operation.AUTO;
-                if (item.DataEntities.ContainsKey("2051") && item.DataEntities["2051"].NumericValue == 1)
+                if (unit.DataEntities.ContainsKey("2051") && unit.DataEntities["2051"].NumericValue == 1)
                 {
                     mode = Operation.COOL;
                 }
-                else if (item.DataEntities.ContainsKey("2052") && item.DataEntities["2052"].NumericValue == 1)
+                else if (unit.DataEntities.ContainsKey("2052") && unit.DataEntities["2052"].NumericValue == 1)
                 {
                     mode = Operation.DRY;
                 }
-                else if (item.DataEntities.ContainsKey("2053") && item.DataEntities["2053"].NumericValue == 1)
+                else if (unit.DataEntities.ContainsKey("2053") && unit.DataEntities["2053"].NumericValue == 1)
                 {
                     mode = Operation.FAN;
                 }
-                else if (item.DataEntities.ContainsKey("2050") && item.DataEntities["2050"].NumericValue == 1)
+                else if (unit.DataEntities.ContainsKey("2050") && unit.DataEntities["2050"].NumericValue == 1)
                 {
                     mode = Operation.HEAT;
                 }
-                else if (item.DataEntities.ContainsKey("2055") && item.DataEntities["2055"].NumericValue == 1)
+                else if (unit.DataEntities.ContainsKey("2055") && unit.DataEntities["2055"].NumericValue == 1)
                 {
                     mode = Operation.AUTO;
                 }
@@ -595,9 +595,9 @@ namespace TalbeNia.View
                 // Only raw values 0, 2, 4 and 5 map to a distinct speed; 1, 3 and anything else
                 // fall back to AUTO. For example, 4 highlights Middle and 3 highlights Auto.
                 FanSpeed fs = FanSpeed.AUTO;
-                if( item.DataEntities.ContainsKey("CK0004") )
+                if( unit.DataEntities.ContainsKey("CK0004") )
                 {
-                    switch((int)item.DataEntities["CK0004"].NumericValue)
+                    switch((int)unit.DataEntities["CK0004"].NumericValue)
                     {
                         case 0: fs =FanSpeed.AUTO; break;
                         case 2: fs =FanSpeed.LOW; break;
@@ -616,18 +616,18 @@ namespace TalbeNia.View
 
                 // The set temperature is read from PresentData rather than NumericValue.
                 // Convert.ToInt32 throws if that text is not a whole number.
-                if (item.DataEntities.ContainsKey("CK0003"))
+                if (unit.DataEntities.ContainsKey("CK0003"))
                 {
-                    TalbeNia.Shared.DataEntity de = item.DataEntities["CK0003"];
+                    TalbeNia.Shared.DataEntity de = unit.DataEntities["CK0003"];
                     this.SetTemp = Convert.ToInt32(de.PresentData);
                 }
 
                 // Without a HotWaterOnOff entry, the water on/off highlight keeps whatever the
                 // previously shown unit left.
-                if (item.DataEntities.ContainsKey("HotWaterOnOff"))
+                if (unit.DataEntities.ContainsKey("HotWaterOnOff"))
                 {
 
-                    if (item.DataEntities["HotWaterOnOff"].NumericValue == 1)
+                    if (unit.DataEntities["HotWaterOnOff"].NumericValue == 1)
                     {
                         this.SetHotWaterOnOffButtonAppearaceToHottracked(true, true);
                     }
@@ -640,9 +640,9 @@ namespace TalbeNia.View
                 // The mode is applied only when the entry exists. Values outside 0 to 3 show as
                 // Normal, so NoHydro is never passed to the highlighter here.
                 HydroOperation hydroOper = HydroOperation.NoHydro;
-                if (item.DataEntities.ContainsKey("HotWaterMode"))
+                if (unit.DataEntities.ContainsKey("HotWaterMode"))
                 {
-                    switch ((int)item.DataEntities["HotWaterMode"].NumericValue)
+                    switch ((int)unit.DataEntities["HotWaterMode"].NumericValue)
                     {
                         case 0: hydroOper = HydroOperation.HydroForce;  break;
                         case 1: hydroOper = HydroOperation.HydroSave;   break;
@@ -655,9 +655,9 @@ namespace TalbeNia.View
                     SetWaterOperButtonAppearaceToHottracked(hydroOper);
                 }
 
-                if (item.DataEntities.ContainsKey("HotWaterSetTemp"))
+                if (unit.DataEntities.ContainsKey("HotWaterSetTemp"))
                 {
-                    TalbeNia.Shared.DataEntity de = item.DataEntities["HotWaterSetTemp"];
+                    TalbeNia.Shared.DataEntity de = unit.DataEntities["HotWaterSetTemp"];
                     this.WaterSetTemp = Convert.ToInt32(de.PresentData);
                 }
                 
