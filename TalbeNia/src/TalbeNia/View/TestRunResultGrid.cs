@@ -97,7 +97,7 @@ namespace TalbeNia.View
         {
             // Starts true, so with no outdoor data at all the main EEV row ends up hidden.
             bool isAllAutoMode = true;
-            foreach (ReportOutdoorData od in ServiceManager.ReportDataService.ReportOutdoorData)
+            foreach (ReportOutdoorData outdoorData in ServiceManager.ReportDataService.ReportOutdoorData)
             {
                 foreach (UltraGridRow row in _ultraGrid.DisplayLayout.Rows)
                 {
@@ -105,7 +105,7 @@ namespace TalbeNia.View
                     {
                         // The outdoor address is used as the column key, so it has to match one of
                         // the unit columns such as "200".
-                        if (row.Cells[od.OutdoorAddr.ToString()].Value.ToString() != LocalText.GetInstance().GetDomainText("Idiom_OpAuto"))
+                        if (row.Cells[outdoorData.OutdoorAddr.ToString()].Value.ToString() != LocalText.GetInstance().GetDomainText("Idiom_OpAuto"))
                         {
                             isAllAutoMode = false;
                         }
