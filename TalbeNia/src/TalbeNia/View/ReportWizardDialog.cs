@@ -158,7 +158,7 @@ namespace TalbeNia.View
 		//-------------------------------------
 		//
 		// UI Setting functions
-		// Sets U St art.
+		// UI Setting Starts.
 		//
 		//-------------------------------------
 		// Initialize UI Setting
