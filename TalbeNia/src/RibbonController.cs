@@ -524,17 +524,17 @@ namespace TalbeNia.Controller
 
             // The last folder used is kept under the current user's registry key. The key is
             // created on first use, and the dialog then starts in the application folder.
-            RegistryKey a = Registry.CurrentUser.OpenSubKey("Software\\S-NET pro\\FilePath", true);
+            RegistryKey filePathKey = Registry.CurrentUser.OpenSubKey("Software\\S-NET pro\\FilePath", true);
             string curPath = Directory.GetCurrentDirectory();
 
-            if (a == null)
+            if (filePathKey == null)
             {
-                a = Registry.CurrentUser.CreateSubKey("Software\\S-NET pro\\FilePath");
+                filePathKey = Registry.CurrentUser.CreateSubKey("Software\\S-NET pro\\FilePath");
                 openFileDialog.InitialDirectory = Application.StartupPath;
             }
             else
             {
-                string path = (string)a.GetValue("FilePath");
+                string path = (string)filePathKey.GetValue("FilePath");
                 // If the saved folder no longer exists, the RecordData folder under the user's
                 // documents is used instead.
                 if (Directory.Exists(path))
@@ -559,11 +559,11 @@ namespace TalbeNia.Controller
             if (result == DialogResult.OK)
             {
                 // Only a confirmed choice updates the remembered folder.
-                a.SetValue("FilePath", Path.GetDirectoryName(openFileDialog.FileName), RegistryValueKind.String);
+                filePathKey.SetValue("FilePath", Path.GetDirectoryName(openFileDialog.FileName), RegistryValueKind.String);
                 selectFilePath = openFileDialog.FileName;
             }          
 
-            a.Close();
+            filePathKey.Close();
 
             return result;
         }
