@@ -73,13 +73,13 @@ namespace TalbeNia.Controller
 
         /// <summary>
         /// Sends one control frame to each unit whose address is in selectedKeys; none when the
-        /// list is empty. flag locks the units' own remotes.
+        /// list is empty. lockRemote locks the units' own remotes.
         /// </summary>
-        public void ExecuteRemocon(ArrayList selectedKeys, Action action, string value, bool flag)
+        public void ExecuteRemocon(ArrayList selectedKeys, Action action, string value, bool lockRemote)
         {
             foreach (string key in selectedKeys)
             {
-                ServiceManager.CommunicationService.Send(BuildControlFrame(byte.Parse(key), action, value, flag));
+                ServiceManager.CommunicationService.Send(BuildControlFrame(byte.Parse(key), action, value, lockRemote));
             }
         }
 
@@ -107,11 +107,11 @@ namespace TalbeNia.Controller
             }
         }
 
-        internal static byte[] BuildControlFrame(byte address, Action action, string value, bool flag)
+        internal static byte[] BuildControlFrame(byte address, Action action, string value, bool lockRemote)
         {
             byte[] data = new byte[8];
             data[0] = ItemLock;
-            data[5] = (byte)(flag ? 1 : 0);
+            data[5] = (byte)(lockRemote ? 1 : 0);
             switch (action)
             {
                 case Action.Power:
