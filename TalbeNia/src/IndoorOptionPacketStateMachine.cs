@@ -121,7 +121,7 @@ namespace TalbeNia.Controller
                                 {
                                     _nextState = IndoorOptionState.WriteProductGeneral;
                                 }
-                                else if (Request.MustWriteWriteInstallationOption)
+                                else if (Request.MustWriteInstallationOption)
                                 {
                                     _nextState = IndoorOptionState.WriteInstallGeneral;
                                 }
@@ -162,7 +162,7 @@ namespace TalbeNia.Controller
                                     _state = IndoorOptionState.WriteProductGeneralReceived;
                                     _nextState = IndoorOptionState.WriteProductExtend;
                                 }
-                                else if (Request.MustWriteWriteInstallationOption)
+                                else if (Request.MustWriteInstallationOption)
                                 {
                                     _state = IndoorOptionState.WriteInstallGeneralReceived;
                                     _nextState = IndoorOptionState.WriteInstallExtend;
@@ -240,7 +240,7 @@ namespace TalbeNia.Controller
                             {
                                 _nextState = IndoorOptionState.WriteProductGeneral;
                             }
-                            else if (Request.MustWriteWriteInstallationOption)
+                            else if (Request.MustWriteInstallationOption)
                             {
                                 _nextState = IndoorOptionState.WriteInstallGeneral;
                             }
@@ -279,7 +279,7 @@ namespace TalbeNia.Controller
                             _state = IndoorOptionState.WriteProductExtendReceived;
                             // When installation is not flagged, the write finishes after the
                             // product group.
-                            if (Request.MustWriteWriteInstallationOption)
+                            if (Request.MustWriteInstallationOption)
                             {
                                 _nextState = IndoorOptionState.WriteInstallGeneral;
                             }

@@ -15,7 +15,7 @@ namespace TalbeNia.Controller
         public IndoorOptionTask Task = IndoorOptionTask.Initial;
         public bool MustWriteCycleOption;
         public bool MustWriteProductOption;
-        public bool MustWriteWriteInstallationOption;
+        public bool MustWriteInstallationOption;
         /// <summary>
         /// On a write that includes the cycle group, the group written after it: Product when
         /// the product group is written too, else Installation.

@@ -83,7 +83,7 @@ namespace TalbeNia.Controller
                 }
                 if (_indoorOptionCodes.Count == 0) return;
                 request.MustWriteProductOption = _indoorOptionCodes.ContainsKey(IndoorOptionType.Product);
-                request.MustWriteWriteInstallationOption = _indoorOptionCodes.ContainsKey(IndoorOptionType.Installation);
+                request.MustWriteInstallationOption = _indoorOptionCodes.ContainsKey(IndoorOptionType.Installation);
                 request.MustWriteCycleOption = _indoorOptionCodes.ContainsKey(IndoorOptionType.Cycle);
                 request.OptionType = request.MustWriteProductOption ? IndoorOptionType.Product : IndoorOptionType.Installation;
             }
