@@ -18,9 +18,9 @@ namespace TalbeNia.Controller
         /// Mode value of the reply that confirms entry. Only in the Initial state does it move the
         /// machine on.
         /// </summary>
-        private const int EntryReceived = 234;
-        private const int ModeReceived = 24;
-        private const int ModeReadCycleReceived = 25;
+        private const int EntryReceived = (int)Mode.Entry;
+        private const int ModeReceived = (int)Mode.RespondGeneral;
+        private const int ModeReadCycleReceived = (int)Mode.RespondExtend;
 
         private IndoorOptionTask _task = IndoorOptionTask.Initial;
         private IndoorOptionState _state = IndoorOptionState.Initial;
