@@ -142,7 +142,7 @@ namespace TalbeNia.Controller
                             // On a read, the entry reply must also carry 0x03 in Packet[4], the
                             // same value the cycle extend reply is checked for. On a write this
                             // byte is not checked here.
-                            if (Request.Task == IndoorOptionTask.Read && _resultPacket.Packet[4] == 0x03)
+                            if (Request.Task == IndoorOptionTask.Read && _resultPacket.Packet[4] == (byte)IndoorOptionType.Cycle)
                             {
                                 _state = IndoorOptionState.ReadCycleGeneralReceived;
                                 _nextState = IndoorOptionState.ReadCycleExtend;
@@ -177,7 +177,7 @@ namespace TalbeNia.Controller
                         // Replies alternate between mode 24 for a general block and mode 25 for an
                         // extended block. Packet[4] picks the group: 0x03 is cycle, 0x01 is
                         // product and 0x02 is installation.
-                        if (_resultPacket.Mode == ModeExtendReceived && _resultPacket.Packet[4] == 0x03)
+                        if (_resultPacket.Mode == ModeExtendReceived && _resultPacket.Packet[4] == (byte)IndoorOptionType.Cycle)
                         {
                             _state = IndoorOptionState.ReadCycleExtendReceived;
                             _nextState = IndoorOptionState.ReadProductGeneral;
@@ -187,7 +187,7 @@ namespace TalbeNia.Controller
 
                 case IndoorOptionState.ReadCycleExtendReceived:
                     {
-                        if (_resultPacket.Mode == ModeGeneralReceived && _resultPacket.Packet[4] == 0x01)
+                        if (_resultPacket.Mode == ModeGeneralReceived && _resultPacket.Packet[4] == (byte)IndoorOptionType.Product)
                         {
                             _state = IndoorOptionState.ReadProductGeneralReceived;
                             _nextState = IndoorOptionState.ReadProductExtend;
@@ -197,7 +197,7 @@ namespace TalbeNia.Controller
 
                 case IndoorOptionState.ReadProductGeneralReceived:
                     {
-                        if (_resultPacket.Mode == ModeExtendReceived && _resultPacket.Packet[4] == 0x01)
+                        if (_resultPacket.Mode == ModeExtendReceived && _resultPacket.Packet[4] == (byte)IndoorOptionType.Product)
                         {
                             _state = IndoorOptionState.ReadProductExtendReceived;
                             _nextState = IndoorOptionState.ReadInstallGeneral;
@@ -207,7 +207,7 @@ namespace TalbeNia.Controller
 
                 case IndoorOptionState.ReadProductExtendReceived:
                     {
-                        if (_resultPacket.Mode == ModeGeneralReceived && _resultPacket.Packet[4] == 0x02)
+                        if (_resultPacket.Mode == ModeGeneralReceived && _resultPacket.Packet[4] == (byte)IndoorOptionType.Installation)
                         {
                             _state = IndoorOptionState.ReadInstallGeneralReceived;
                             _nextState = IndoorOptionState.ReadInstallExtend;
@@ -217,7 +217,7 @@ namespace TalbeNia.Controller
 
                 case IndoorOptionState.ReadInstallGeneralReceived:
                     {
-                        if (_resultPacket.Mode == ModeExtendReceived && _resultPacket.Packet[4] == 0x02)
+                        if (_resultPacket.Mode == ModeExtendReceived && _resultPacket.Packet[4] == (byte)IndoorOptionType.Installation)
                         {
                             _state = IndoorOptionState.ReadInstallExtendReceived;
                             // Packet[4] 0x02 on mode 25 ends the read sequence. NextState goes
@@ -231,7 +231,7 @@ namespace TalbeNia.Controller
 
                 case IndoorOptionState.WriteCycleGeneralReceived:
                     {
-                        if (_resultPacket.Mode == ModeExtendReceived && _resultPacket.Packet[4] == 0x03)
+                        if (_resultPacket.Mode == ModeExtendReceived && _resultPacket.Packet[4] == (byte)IndoorOptionType.Cycle)
                         {
                             _state = IndoorOptionState.WriteCycleExtendReceived;
                             // After cycle, the chain goes to the next flagged group. WriteComplete
@@ -258,13 +258,13 @@ namespace TalbeNia.Controller
                         // whether the product or installation general reply is expected. The two
                         // must agree, or the machine stops here.
                         if ((Request.OptionType == IndoorOptionType.Product) && 
-                            _resultPacket.Mode == ModeGeneralReceived && _resultPacket.Packet[4] == 0x01)
+                            _resultPacket.Mode == ModeGeneralReceived && _resultPacket.Packet[4] == (byte)IndoorOptionType.Product)
                         {
                             _state = IndoorOptionState.WriteProductGeneralReceived;
                             _nextState = IndoorOptionState.WriteProductExtend;
                         }
                         else if ((Request.OptionType == IndoorOptionType.Installation) &&
-                            _resultPacket.Mode == ModeGeneralReceived && _resultPacket.Packet[4] == 0x02)
+                            _resultPacket.Mode == ModeGeneralReceived && _resultPacket.Packet[4] == (byte)IndoorOptionType.Installation)
                         {
                             _state = IndoorOptionState.WriteInstallGeneralReceived;
                             _nextState = IndoorOptionState.WriteInstallExtend;
@@ -274,7 +274,7 @@ namespace TalbeNia.Controller
 
                 case IndoorOptionState.WriteProductGeneralReceived:
                     {
-                        if (_resultPacket.Mode == ModeExtendReceived && _resultPacket.Packet[4] == 0x01)
+                        if (_resultPacket.Mode == ModeExtendReceived && _resultPacket.Packet[4] == (byte)IndoorOptionType.Product)
                         {
                             _state = IndoorOptionState.WriteProductExtendReceived;
                             // When installation is not flagged, the write finishes after the
@@ -293,7 +293,7 @@ namespace TalbeNia.Controller
 
                 case IndoorOptionState.WriteProductExtendReceived:
                     {
-                        if (_resultPacket.Mode == ModeGeneralReceived && _resultPacket.Packet[4] == 0x02)
+                        if (_resultPacket.Mode == ModeGeneralReceived && _resultPacket.Packet[4] == (byte)IndoorOptionType.Installation)
                         {
                             _state = IndoorOptionState.WriteInstallGeneralReceived;
                             _nextState = IndoorOptionState.WriteInstallExtend;
@@ -303,7 +303,7 @@ namespace TalbeNia.Controller
 
                 case IndoorOptionState.WriteInstallGeneralReceived:
                     {
-                        if (_resultPacket.Mode == ModeExtendReceived && _resultPacket.Packet[4] == 0x02)
+                        if (_resultPacket.Mode == ModeExtendReceived && _resultPacket.Packet[4] == (byte)IndoorOptionType.Installation)
                         {
                             _state = IndoorOptionState.WriteInstallExtendReceived;
 
