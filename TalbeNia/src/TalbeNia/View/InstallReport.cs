@@ -50,8 +50,8 @@ namespace TalbeNia.View
 			// Shared.dll is loaded from the application folder, so loading fails if it is not
 			// deployed next to the executable.
 			Assembly sharedAssembly = Assembly.LoadFrom(Application.StartupPath + "\\" + "Shared.dll");
-			var info = new ResourceManager("TalbeNia.Shared.Properties.Resources", sharedAssembly);
-			var image = (Image)info.GetObject("QuavilorLogoSimple");
+			var sharedResources = new ResourceManager("TalbeNia.Shared.Properties.Resources", sharedAssembly);
+			var image = (Image)sharedResources.GetObject("QuavilorLogoSimple");
 			PageSettings.Margins.Top = (float)0.10;
 			PageSettings.Margins.Bottom = (float)0.10;
 			PageSettings.Margins.Left = (float)0.10;
@@ -192,30 +192,30 @@ namespace TalbeNia.View
 			// One character class holding every invalid file-name character; each match becomes a
 			// space.
 			string invalidStr = string.Format("[{0}]",Regex.Escape(new string(Path.GetInvalidFileNameChars())));
-			Regex r = new Regex(invalidStr, RegexOptions.Singleline | RegexOptions.CultureInvariant | RegexOptions.Compiled );
+			Regex invalidCharRegex = new Regex(invalidStr, RegexOptions.Singleline | RegexOptions.CultureInvariant | RegexOptions.Compiled );
 
 			// The row is found by its localized key with quotes doubled for the filter. Only the
 			// first match is used, and a missing row throws; an empty value gives an empty part.
 			var strSiteName = (TalbeNia.Service.ServiceManager.ReportDataService.ReportDataSet.SiteInfoTable.Select("ItemStringKey = '" + TalbeNia.Shared.Localizer.GetInstance()["Report_SiteInfo_SiteName"].Replace("'", "''") + "'"))[0]["Value"] as string ?? "";
-			strSiteName = r.Replace(strSiteName," ");
+			strSiteName = invalidCharRegex.Replace(strSiteName," ");
 			if ( 40 < strSiteName.Length )
 			{
 				strSiteName = strSiteName.Substring(0,40);
 			}
 
 			var strOutdoorUnitLocation = (TalbeNia.Service.ServiceManager.ReportDataService.ReportDataSet.SiteInfoTable.Select("ItemStringKey = '" + TalbeNia.Shared.Localizer.GetInstance()["Report_SiteInfo_OutdoorUnitLocation"].Replace("'", "''") + "'"))[0]["Value"] as string ?? "";
-			strOutdoorUnitLocation = r.Replace(strOutdoorUnitLocation," ");
+			strOutdoorUnitLocation = invalidCharRegex.Replace(strOutdoorUnitLocation," ");
 			if ( 40 < strOutdoorUnitLocation.Length )
 			{
 				strOutdoorUnitLocation = strOutdoorUnitLocation.Substring(0,40);
 			}
 
 			// With no serial value, the name ends in "_.pdf".
-			var strOutdoorSerialNumber = ServiceManager.DisplayService.GetGadgetEntity(new DisplayKEY(200, "Outdoor_SerialNumber"));
+			var outdoorSerialNumberEntity = ServiceManager.DisplayService.GetGadgetEntity(new DisplayKEY(200, "Outdoor_SerialNumber"));
 			String outdoorSerialNumber = "";
-			if ( null != strOutdoorSerialNumber && null != strOutdoorSerialNumber.Value )
+			if ( null != outdoorSerialNumberEntity && null != outdoorSerialNumberEntity.Value )
 			{
-				outdoorSerialNumber = (string)strOutdoorSerialNumber.Value;
+				outdoorSerialNumber = (string)outdoorSerialNumberEntity.Value;
 			}
 			else
 			{
