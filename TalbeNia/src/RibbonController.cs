@@ -112,18 +112,18 @@ namespace TalbeNia.Controller
             set
             {
                 ButtonTool connectButton = _thisToolbarManager.Tools["Connect"] as ButtonTool;
-                ButtonTool connectButton2 = _thisToolbarManager.Tools["MenuHome_SerialPort_Connect"] as ButtonTool;
+                ButtonTool homeConnectButton = _thisToolbarManager.Tools["MenuHome_SerialPort_Connect"] as ButtonTool;
                 if (value == true)
                 {
                     connectButton.SharedProps.Caption = LocalText.GetInstance().GetAppText("Idiom_Disconnect");
-                    connectButton2.SharedProps.Caption = LocalText.GetInstance().GetAppText("Idiom_Disconnect");
-                    connectButton2.SharedProps.AppearancesLarge.Appearance.Image = TalbeNia.View.Properties.Resources.Disconnect_Serial;
+                    homeConnectButton.SharedProps.Caption = LocalText.GetInstance().GetAppText("Idiom_Disconnect");
+                    homeConnectButton.SharedProps.AppearancesLarge.Appearance.Image = TalbeNia.View.Properties.Resources.Disconnect_Serial;
                 }
                 else
                 {
                     connectButton.SharedProps.Caption = LocalText.GetInstance().GetAppText("Idiom_Connect");
-                    connectButton2.SharedProps.Caption = LocalText.GetInstance().GetAppText("Idiom_Connect");
-                    connectButton2.SharedProps.AppearancesLarge.Appearance.Image = TalbeNia.View.Properties.Resources.Connect_Serial;
+                    homeConnectButton.SharedProps.Caption = LocalText.GetInstance().GetAppText("Idiom_Connect");
+                    homeConnectButton.SharedProps.AppearancesLarge.Appearance.Image = TalbeNia.View.Properties.Resources.Connect_Serial;
                 }
                 connectButton.Tag = value;
             }
