@@ -25,7 +25,7 @@ namespace TalbeNia.Controller
                 ConfigurationRegistry.SetLocaleRegistry("Software\\S-NET pro\\Locale", Thread.CurrentThread.CurrentCulture);
                 // On first run the stored value is the current culture itself, so the UI culture
                 // needs no change.
-                ci = Thread.CurrentThread.CurrentCulture;;
+                ci = Thread.CurrentThread.CurrentCulture;
             }
             else
             {
