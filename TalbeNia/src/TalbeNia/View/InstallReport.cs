@@ -127,17 +127,16 @@ namespace TalbeNia.View
 			}
 
 			#region BitmapPanel title(Image label)
-			// This local shadows the header field label1, which is left unchanged.
-			DataDynamics.ActiveReports.Label label1 = new DataDynamics.ActiveReports.Label();
-			label1.Height = (float)0.31500;
-			label1.HyperLink = null;
-			label1.Left = (float)0.137;
-			label1.Style = "font-family: Arial Unicode MS; font-size: 12pt; font-weight: bold; text-decoration: underline";
-			label1.Text = "■ " + label;
-			label1.Top = nextTop;
-			label1.Width = (float)5.427;
-			detail.Controls.Add(label1);
-			nextTop += label1.Height;
+			DataDynamics.ActiveReports.Label titleLabel = new DataDynamics.ActiveReports.Label();
+			titleLabel.Height = (float)0.31500;
+			titleLabel.HyperLink = null;
+			titleLabel.Left = (float)0.137;
+			titleLabel.Style = "font-family: Arial Unicode MS; font-size: 12pt; font-weight: bold; text-decoration: underline";
+			titleLabel.Text = "■ " + label;
+			titleLabel.Top = nextTop;
+			titleLabel.Width = (float)5.427;
+			detail.Controls.Add(titleLabel);
+			nextTop += titleLabel.Height;
 
 			float labelMarginBottom = (float)0.050;
 			nextTop += labelMarginBottom;
