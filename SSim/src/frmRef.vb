@@ -255,7 +255,7 @@ Public Class frmRef
     ''' when GetParameter is called. The button stays disabled until GetParameter or the timer
     ''' enables it.
     ''' </summary>
-    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles btnEEPData.Click
+    Private Sub btnEEPData_Click(sender As Object, e As EventArgs) Handles btnEEPData.Click
         On Error Resume Next
         If Emulator Then
             GetMeas()
@@ -821,7 +821,7 @@ Public Class frmRef
     Dim IsProcess As Boolean
     Dim ProcessPercent As Integer
     Dim sw As New Stopwatch
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnClose.Click
+    Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click
         Me.Close()
     End Sub
 
@@ -957,7 +957,7 @@ Public Class frmRef
 
     End Sub
 
-    Private Sub Button3_Click_1(sender As Object, e As EventArgs) Handles Button3.Click
+    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
 
         ' / is floating-point division, so this is true only while k is 0. The first click adds
         ' option 10, and later clicks add option 14.
