@@ -848,9 +848,9 @@ Public Class frmRef
         End If
 
         If RefrigerantProcess > 0 Then
-            ' j holds the step from the previous tick, so the stopwatch restarts only when the
+            ' LastProcess is the step of the previous tick, so the stopwatch restarts only when the
             ' step rises from 0 to a positive value.
-            If j = 0 Then
+            If LastProcess = 0 Then
                 sw.Reset()
                 sw.Start()
             End If
@@ -859,7 +859,7 @@ Public Class frmRef
         End If
 
 
-        j = RefrigerantProcess
+        LastProcess = RefrigerantProcess
 
         ' Result codes read here are 0 not run, 1 complete, 2 indeterminate and 3 subcooling not
         ' secured. Only code 1 with the step outside 1 to 7 re-enables Data Import.
@@ -959,9 +959,9 @@ Public Class frmRef
 
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
 
-        ' / is floating-point division, so this is true only while k is 0. The first click adds
-        ' option 10, and later clicks add option 14.
-        If k / 2 = 0 Then
+        ' / is floating-point division, so this holds only while ModulesAdded is 0. The first click
+        ' adds option 10, and later clicks add option 14.
+        If ModulesAdded / 2 = 0 Then
 
             Dim Mdl As New CModule()
 
@@ -986,7 +986,7 @@ Public Class frmRef
         End If
 
 
-        k = k + 1
+        ModulesAdded = ModulesAdded + 1
     End Sub
 
     Dim IsJudgeSC As CI.enmJudgeSC
@@ -1005,7 +1005,7 @@ Public Class frmRef
         dvmData.IdList.Add(ID)
     End Sub
 
-    Dim j, k As Integer
+    Dim LastProcess, ModulesAdded As Integer
     Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
         RaiseEvent RefrigerantDataRequested(Me, New EventArgs)
     End Sub
