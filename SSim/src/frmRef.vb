@@ -99,14 +99,12 @@ Public Class frmRef
                 ' only for kept units, so MdlList is filled from slot 0 without gaps.
                 If Option_ > 0 Then
 
-                    Dim newModule = New CModule()
+                    Dim Mdl = New CModule()
 
                     'Option 을 가지고 모듈을 만든다
-                    newModule.ProjectCode = 81
-                    newModule.OptionCode = Option_
+                    Mdl.ProjectCode = 81
+                    Mdl.OptionCode = Option_
 
-
-                    Dim Mdl = newModule
 
                     dvmData.MdlList(dvmData.OdCount) = Mdl
 
@@ -190,19 +188,16 @@ Public Class frmRef
                     Dim SECOND_HEATING_INDOOR_VOLUME As Integer = NumericValue(datas, "215-17")
                     Dim NOMINAL_COOLING_CAPACITY As Integer = NumericValue(datas, "215-18")
 
-                    Dim int_Result As Integer = DEFAULT_COOLING_INDOOR_VOLUME
-                    Dim int_Index As Integer = SECOND_COOLING_INDOOR_VOLUME
-
                     Try
                         ' A default volume below 8 picks from ids and 8 or more picks from in_FHP,
                         ' with the second volume as the index. For example, 3 and 5 give ids(5) =
                         ' 3600, and 9 and 2 give in_FHP(2) = 13000. An index outside the table
                         ' throws, and the catch uses 6000.
-                        Select Case int_Result
+                        Select Case DEFAULT_COOLING_INDOOR_VOLUME
                             Case Is < 8
-                                Capacity = ids(int_Index)
+                                Capacity = ids(SECOND_COOLING_INDOOR_VOLUME)
                             Case Is >= 8
-                                Capacity = in_FHP(int_Index)
+                                Capacity = in_FHP(SECOND_COOLING_INDOOR_VOLUME)
 
                         End Select
                     Catch ex As Exception
@@ -218,14 +213,10 @@ Public Class frmRef
                     newIDUnit = New CIdUnit(dvmData.IDCount + 1)
                     newIDUnit.ProjectCode = ProjectCode
                     newIDUnit.OptionCode = Capacity
-
-                    newIDUnit = newIDUnit
                 Catch ex As Exception
                     newIDUnit = New CIdUnit(dvmData.IDCount + 1)
                     newIDUnit.ProjectCode = FCU_CODE
                     newIDUnit.OptionCode = 6000
-
-                    newIDUnit = CType(newIDUnit, CIdUnit)
                 End Try
 
                 If Not newIDUnit Is Nothing Then
@@ -1000,9 +991,8 @@ Public Class frmRef
         Dim IDN As New CIdUnit(keycode)
         IDN.ProjectCode = 66
         IDN.OptionCode = 14500
-        Dim ID = IDN
 
-        dvmData.IdList.Add(ID)
+        dvmData.IdList.Add(IDN)
     End Sub
 
     Dim LastProcess, ModulesAdded As Integer
