@@ -586,10 +586,10 @@ Public Class frmRef
 
         If Emulator = False Then
 
-            Dim datas1 As List(Of DeviceUnit) = ServiceManager.DeviceUnitService.GetDeviceGroup("OutdoorUnit")
+            Dim outdoorUnits As List(Of DeviceUnit) = ServiceManager.DeviceUnitService.GetDeviceGroup("OutdoorUnit")
 
             ' Nothing here means no device data yet, so the form closes rather than open empty.
-            If datas1 Is Nothing Then
+            If outdoorUnits Is Nothing Then
                 If language.ToString() = "ko" Then
                     MsgBox("통신이 되지 않습니다. 잠시 후 다시 열어 주세요", MsgBoxStyle.OkOnly, "S-NET Pro")
                 Else
@@ -600,7 +600,7 @@ Public Class frmRef
             End If
 
             ' The version, and later the progress, are read from the first outdoor unit only.
-            Dim datas As Dictionary(Of String, DataEntity) = datas1.Item(0).DataEntities
+            Dim datas As Dictionary(Of String, DataEntity) = outdoorUnits.Item(0).DataEntities
             Dim Micom As String = ""
             If datas Is Nothing Then
                 Me.Close()
@@ -626,19 +626,19 @@ Public Class frmRef
                 Return
             End If
 
-            Dim versino As Integer
+            Dim PackedVersion As Integer
             Try
                 Dim MicomVersion As String = Micom.Split(" "c)(0)
-                Dim MicomVersion1 As String() = MicomVersion.Split("-"c)
-                Dim Version As Integer = CInt(Val(MicomVersion1(0)))
-                Dim Version2 As Integer = CInt(Val(MicomVersion1(1)))
-                Dim Version3 As Integer = CInt(Val(MicomVersion1(2)))
+                Dim VersionParts As String() = MicomVersion.Split("-"c)
+                Dim Major As Integer = CInt(Val(VersionParts(0)))
+                Dim Minor As Integer = CInt(Val(VersionParts(1)))
+                Dim Patch As Integer = CInt(Val(VersionParts(2)))
                 ' Packs the first space-separated token "major-minor-patch" into one number. For
                 ' example, "13-02-06" gives 13*10000 + 2*100 + 6 = 130206, the lowest version
                 ' accepted. A token with fewer than three parts throws, and that is reported as
                 ' the version still being read.
-                versino = Version * 10000 + Version2 * 100 + Version3
-                If versino < 130206 Then
+                PackedVersion = Major * 10000 + Minor * 100 + Patch
+                If PackedVersion < 130206 Then
                     If language.ToString() = "ko" Then
                         MsgBox("해당 기능을 지원하지 않는 모델입니다. 마이컴 버전 13-02-06 이후로 업그레이드 해 주세요", MsgBoxStyle.OkOnly, "S-NET Pro")
                     Else
@@ -795,15 +795,15 @@ Public Class frmRef
 
     Private Sub btnPipe_Click(sender As Object, e As EventArgs) Handles btnPipe.Click
         On Error Resume Next
-        Dim dlg2 As New dlgPipe(ConnPipe)
-        If dlg2.ShowDialog <> DialogResult.OK Then
+        Dim dlg As New dlgPipe(ConnPipe)
+        If dlg.ShowDialog <> DialogResult.OK Then
 
         Else
             ' Only an OK result refreshes the pipe view from ConnPipe.
             Result11.SetPipe(ConnPipe)
 
         End If
-        dlg2.Dispose()
+        dlg.Dispose()
     End Sub
 
     Dim RefrigerantResult As Integer
@@ -964,14 +964,14 @@ Public Class frmRef
 
 
         Else
-            Dim Mdl2 As New CModule()
+            Dim Mdl As New CModule()
 
-            Mdl2.ProjectCode = 81
-            Mdl2.OptionCode = 14
+            Mdl.ProjectCode = 81
+            Mdl.OptionCode = 14
 
             dvmData.OdCount = dvmData.OdCount + 1
             Dim Index = dvmData.OdCount - 1
-            dvmData.MdlList(Index) = Mdl2
+            dvmData.MdlList(Index) = Mdl
 
 
         End If
