@@ -29,7 +29,7 @@ Partial Class frmRef
         Me.Label2 = New System.Windows.Forms.Label()
         Me.Panel1 = New System.Windows.Forms.Panel()
         Me.Result1 = New SSim.Result()
-        Me.Result11 = New SSim.Result1()
+        Me.PipeResult1 = New SSim.PipeResult()
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
         Me.chkPipe = New System.Windows.Forms.CheckBox()
         Me.btnPipe = New System.Windows.Forms.Button()
@@ -108,7 +108,7 @@ Partial Class frmRef
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.Panel1.Controls.Add(Me.Result1)
-        Me.Panel1.Controls.Add(Me.Result11)
+        Me.Panel1.Controls.Add(Me.PipeResult1)
         Me.Panel1.Location = New System.Drawing.Point(16, 74)
         Me.Panel1.Name = "Panel1"
         Me.Panel1.Size = New System.Drawing.Size(392, 222)
@@ -123,14 +123,14 @@ Partial Class frmRef
         Me.Result1.Size = New System.Drawing.Size(392, 222)
         Me.Result1.TabIndex = 0
         '
-        'Result11
+        'PipeResult1
         '
-        Me.Result11.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.Result11.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Result11.Location = New System.Drawing.Point(0, 0)
-        Me.Result11.Name = "Result11"
-        Me.Result11.Size = New System.Drawing.Size(392, 222)
-        Me.Result11.TabIndex = 1
+        Me.PipeResult1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.PipeResult1.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.PipeResult1.Location = New System.Drawing.Point(0, 0)
+        Me.PipeResult1.Name = "PipeResult1"
+        Me.PipeResult1.Size = New System.Drawing.Size(392, 222)
+        Me.PipeResult1.TabIndex = 1
         '
         'GroupBox1
         '
@@ -365,7 +365,7 @@ Partial Class frmRef
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents Result1 As SSim.Result
-    Friend WithEvents Result11 As SSim.Result1
+    Friend WithEvents PipeResult1 As SSim.PipeResult
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents gbRun As System.Windows.Forms.GroupBox
     Friend WithEvents lblRunStatus As System.Windows.Forms.Label

@@ -736,7 +736,7 @@ Public Class frmRef
         On Error Resume Next
         ' Shows the result in the view that matches the pipe checkbox.
         If chkPipe.Checked Then
-            Result11.Display(dvmData, IsJudgeSC, IsJudgeDOE, IsJudgeSim)
+            PipeResult1.Display(dvmData, IsJudgeSC, IsJudgeDOE, IsJudgeSim)
         Else
             Result1.Display(dvmData, IsJudgeSC, IsJudgeDOE, IsJudgeSim)
         End If
@@ -784,8 +784,8 @@ Public Class frmRef
 
         If chkPipe.Checked = True Then
             btnPipe.Enabled = True
-            Result11.SetPipe(ConnPipe)
-            Result11.BringToFront()
+            PipeResult1.SetPipe(ConnPipe)
+            PipeResult1.BringToFront()
         Else
             btnPipe.Enabled = False
             Result1.BringToFront()
@@ -800,7 +800,7 @@ Public Class frmRef
 
         Else
             ' Only an OK result refreshes the pipe view from ConnPipe.
-            Result11.SetPipe(ConnPipe)
+            PipeResult1.SetPipe(ConnPipe)
 
         End If
         dlg.Dispose()

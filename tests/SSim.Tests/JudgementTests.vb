@@ -65,7 +65,7 @@ Public Class JudgementTests
     Private Shared Function Judgement(ByVal withPipe As Boolean, ByVal Tcondout As Double) As String
         Dim thread As Integer
         Dim f As frmRef = Run(withPipe, Tcondout, thread)
-        Return f.Controls.Find(If(withPipe, "Result11", "Result1"), True)(0).Controls("lblJudgement").Text
+        Return f.Controls.Find(If(withPipe, "PipeResult1", "Result1"), True)(0).Controls("lblJudgement").Text
     End Function
 
     <Theory>

@@ -1,4 +1,4 @@
-Public Class Result1
+Public Class PipeResult
     Dim lblDOE(3) As Label
     Dim lstpipe(6) As lstPipeDisplay
     Dim IsJudgeSC As CI.enmJudgeSC

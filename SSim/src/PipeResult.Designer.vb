@@ -1,5 +1,5 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class Result1
+Partial Class PipeResult
     Inherits System.Windows.Forms.UserControl
 
     'UserControl은 Dispose를 재정의하여 구성 요소 목록을 정리합니다.
@@ -437,7 +437,7 @@ Partial Class Result1
         Me.LstPipeDisplay3.Size = New System.Drawing.Size(102, 21)
         Me.LstPipeDisplay3.TabIndex = 2
         '
-        'Result1
+        'PipeResult
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
@@ -474,7 +474,7 @@ Partial Class Result1
         Me.Controls.Add(Me.Label44)
         Me.Controls.Add(Me.Label46)
         Me.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Name = "Result1"
+        Me.Name = "PipeResult"
         Me.Size = New System.Drawing.Size(376, 267)
         Me.ResumeLayout(False)
         Me.PerformLayout()
