@@ -419,8 +419,8 @@ Public Class frmRef
 
         ' Every node added to CurDB is given a Channel if it lacks one.
         If ConnPipe.Ch Is Nothing Then ConnPipe.Ch = New Channel
-        For Each n03 In ConnPipe.Nodes
-            If n03.Ch Is Nothing Then n03.Ch = New Channel
+        For Each assy In ConnPipe.Nodes
+            If assy.Ch Is Nothing Then assy.Ch = New Channel
         Next
 
         CurDB.root.Nodes.Add(ConnPipe)
@@ -496,48 +496,48 @@ Public Class frmRef
                     nFamily = 9
             End Select
 
-            Dim Idx As CXNode = Nothing
-            For Each n2 In dvmDB.root.Nodes
-                If n2.ProjectCode = nFamily And n2.OptionCode = Idu.OptionCode Then
-                    Idx = n2
+            Dim IdNode As CXNode = Nothing
+            For Each n1 In dvmDB.root.Nodes
+                If n1.ProjectCode = nFamily And n1.OptionCode = Idu.OptionCode Then
+                    IdNode = n1
                     Exit For
                 End If
             Next
 
             ' An indoor unit with no matching DB entry still gets an empty group node, so every
             ' unit in IdList has an Item.
-            If Idx Is Nothing Then
-                Idx = New CXNode
-                Idx.Type = enmItemType.TypeIDGroup
+            If IdNode Is Nothing Then
+                IdNode = New CXNode
+                IdNode.Type = enmItemType.TypeIDGroup
             End If
 
-            If Idx.Ch Is Nothing Then Idx.Ch = New Channel
+            If IdNode.Ch Is Nothing Then IdNode.Ch = New Channel
 
-            Idu.Item = Idx
+            Idu.Item = IdNode
 
-            CurDB.root.Nodes.Add(Idx)
+            CurDB.root.Nodes.Add(IdNode)
         Next
 
         Dim RefCamount As Single = 0
 
-        For Each Node3 As CXNode In CurDB.root.Nodes
-            Select Case Node3.Type
+        For Each node As CXNode In CurDB.root.Nodes
+            Select Case node.Type
                 Case enmItemType.TypePipeGroup
-                    For Each Node4 As CXNode In Node3.Nodes
+                    For Each assy As CXNode In node.Nodes
 
 
-                        Node4.SetRefCharge = 0
-                        For Each pipe In Node4.Pipes
+                        assy.SetRefCharge = 0
+                        For Each pipe In assy.Pipes
                             ' An assembly's charge is the sum over its pipes of refratio times
                             ' length. For example, 0.05 and 20 gives 1.0. It is recomputed on
                             ' every load rather than taken from the file.
-                            Node4.SetRefCharge += pipe.refratio * pipe.length
+                            assy.SetRefCharge += pipe.refratio * pipe.length
                         Next
-                        RefCamount = RefCamount + Node4.SetRefCharge
+                        RefCamount = RefCamount + assy.SetRefCharge
                 Next
                 Case Else
                     ' Nodes other than pipe groups contribute the charge already stored on them.
-                    RefCamount = RefCamount + Node3.SetRefCharge
+                    RefCamount = RefCamount + node.SetRefCharge
             End Select
 
 
