@@ -95,16 +95,16 @@ Public Class CJaMong
             With SerialPort1
                 Dim i As Integer, s As String
                 Dim buff() As Byte
-                Dim count2 As Integer
+                Dim Buffered As Integer
 
                 If Count > 0 Then
                     Dim TimeOutCheckStopWatch As New Stopwatch
                     TimeOutCheckStopWatch.Start()
                     While True
-                        count2 = .BytesToRead
+                        Buffered = .BytesToRead
                         ' Once Count bytes are buffered, those Count are read; any that follow stay
                         ' for the next read.
-                        If count2 >= Count Then
+                        If Buffered >= Count Then
                             ReDim buff(Count - 1)
                             .Read(buff, 0, Count)  '.BytesToRead가 계속 증가하므로 연결 포트에서 읽어들인 Byte수를 한번 읽어서 설정하여야 합니다.
 
@@ -123,10 +123,10 @@ Public Class CJaMong
 
                     End While
                 Else
-                    Dim count1 As Integer = .BytesToRead
-                    If count1 > 0 Then
-                        ReDim buff(count1 - 1)
-                        .Read(buff, 0, count1)
+                    Dim ToRead As Integer = .BytesToRead
+                    If ToRead > 0 Then
+                        ReDim buff(ToRead - 1)
+                        .Read(buff, 0, ToRead)
 
                         For i = 0 To UBound(buff)
                             s = "00" & Hex(buff(i))
