@@ -672,9 +672,9 @@ Public Class frmRef
 
 
         If My.Computer.FileSystem.FileExists(RefPath) Then
-            ConnPipe = CType(CXNode.Load(RefPath), CXNode)
+            ConnPipe = CXNode.Load(RefPath)
         Else
-            ConnPipe = CType(CXNode.Load(My.Application.Info.DirectoryPath & "\ref\Connecting Pipe.xml"), CXNode)
+            ConnPipe = CXNode.Load(My.Application.Info.DirectoryPath & "\ref\Connecting Pipe.xml")
         End If
         ' If no pipe file loads, an empty group with liquid and gas assemblies is created, so
         ' DBLoading always has a pipe group.
