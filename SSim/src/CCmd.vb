@@ -46,7 +46,7 @@ Public Class CCmd
         Me.RunMode = RunMode
         Me.IsRun = IsRun
 
-        Dim b As Byte, buff1 As Byte
+        Dim b As Byte, RunByte As Byte
         Dim rtu1 As Byte, rtu2 As Byte
         Select Case grade
             Case enmAf.자동 : rtu1 = 0
@@ -66,9 +66,9 @@ Public Class CCmd
             Case enmRunMode.난방 : rtu2 = &H84
         End Select
         If Me.IsRun = True Then
-            buff1 = &HF4
+            RunByte = &HF4
         Else
-            buff1 = &H34
+            RunByte = &H34
         End If
 
         If IsRun = True Then
@@ -81,7 +81,7 @@ Public Class CCmd
 
             OutData(6) = rtu1
             OutData(7) = rtu2
-            OutData(8) = buff1
+            OutData(8) = RunByte
             OutData(9) = &H21
             OutData(10) = &H0
             OutData(11) = &H0
