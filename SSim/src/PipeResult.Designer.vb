@@ -340,9 +340,9 @@ Partial Class PipeResult
         Me.LstPipeDisplay1.Location = New System.Drawing.Point(252, 56)
         Me.LstPipeDisplay1.Margin = New System.Windows.Forms.Padding(0)
         Me.LstPipeDisplay1.Name = "LstPipeDisplay1"
-        Me.LstPipeDisplay1.Name1 = "D"
-        Me.LstPipeDisplay1.Name2 = "L"
-        Me.LstPipeDisplay1.Name3 = "S"
+        Me.LstPipeDisplay1.Diameter = "D"
+        Me.LstPipeDisplay1.Length = "L"
+        Me.LstPipeDisplay1.Line = "S"
         Me.LstPipeDisplay1.Size = New System.Drawing.Size(102, 21)
         Me.LstPipeDisplay1.TabIndex = 0
         '
@@ -353,9 +353,9 @@ Partial Class PipeResult
         Me.LstPipeDisplay2.Location = New System.Drawing.Point(252, 76)
         Me.LstPipeDisplay2.Margin = New System.Windows.Forms.Padding(0)
         Me.LstPipeDisplay2.Name = "LstPipeDisplay2"
-        Me.LstPipeDisplay2.Name1 = "1/4"""
-        Me.LstPipeDisplay2.Name2 = "20"
-        Me.LstPipeDisplay2.Name3 = "액"
+        Me.LstPipeDisplay2.Diameter = "1/4"""
+        Me.LstPipeDisplay2.Length = "20"
+        Me.LstPipeDisplay2.Line = "액"
         Me.LstPipeDisplay2.Size = New System.Drawing.Size(102, 21)
         Me.LstPipeDisplay2.TabIndex = 1
         '
@@ -366,9 +366,9 @@ Partial Class PipeResult
         Me.LstPipeDisplay8.Location = New System.Drawing.Point(252, 190)
         Me.LstPipeDisplay8.Margin = New System.Windows.Forms.Padding(0)
         Me.LstPipeDisplay8.Name = "LstPipeDisplay8"
-        Me.LstPipeDisplay8.Name1 = "1/4"""
-        Me.LstPipeDisplay8.Name2 = "20"
-        Me.LstPipeDisplay8.Name3 = "액"
+        Me.LstPipeDisplay8.Diameter = "1/4"""
+        Me.LstPipeDisplay8.Length = "20"
+        Me.LstPipeDisplay8.Line = "액"
         Me.LstPipeDisplay8.Size = New System.Drawing.Size(102, 21)
         Me.LstPipeDisplay8.TabIndex = 2
         '
@@ -379,9 +379,9 @@ Partial Class PipeResult
         Me.LstPipeDisplay7.Location = New System.Drawing.Point(252, 171)
         Me.LstPipeDisplay7.Margin = New System.Windows.Forms.Padding(0)
         Me.LstPipeDisplay7.Name = "LstPipeDisplay7"
-        Me.LstPipeDisplay7.Name1 = "1/4"""
-        Me.LstPipeDisplay7.Name2 = "20"
-        Me.LstPipeDisplay7.Name3 = "액"
+        Me.LstPipeDisplay7.Diameter = "1/4"""
+        Me.LstPipeDisplay7.Length = "20"
+        Me.LstPipeDisplay7.Line = "액"
         Me.LstPipeDisplay7.Size = New System.Drawing.Size(102, 21)
         Me.LstPipeDisplay7.TabIndex = 2
         '
@@ -392,9 +392,9 @@ Partial Class PipeResult
         Me.LstPipeDisplay6.Location = New System.Drawing.Point(252, 152)
         Me.LstPipeDisplay6.Margin = New System.Windows.Forms.Padding(0)
         Me.LstPipeDisplay6.Name = "LstPipeDisplay6"
-        Me.LstPipeDisplay6.Name1 = "1/4"""
-        Me.LstPipeDisplay6.Name2 = "20"
-        Me.LstPipeDisplay6.Name3 = "액"
+        Me.LstPipeDisplay6.Diameter = "1/4"""
+        Me.LstPipeDisplay6.Length = "20"
+        Me.LstPipeDisplay6.Line = "액"
         Me.LstPipeDisplay6.Size = New System.Drawing.Size(102, 21)
         Me.LstPipeDisplay6.TabIndex = 2
         '
@@ -405,9 +405,9 @@ Partial Class PipeResult
         Me.LstPipeDisplay5.Location = New System.Drawing.Point(252, 133)
         Me.LstPipeDisplay5.Margin = New System.Windows.Forms.Padding(0)
         Me.LstPipeDisplay5.Name = "LstPipeDisplay5"
-        Me.LstPipeDisplay5.Name1 = "1/4"""
-        Me.LstPipeDisplay5.Name2 = "20"
-        Me.LstPipeDisplay5.Name3 = "액"
+        Me.LstPipeDisplay5.Diameter = "1/4"""
+        Me.LstPipeDisplay5.Length = "20"
+        Me.LstPipeDisplay5.Line = "액"
         Me.LstPipeDisplay5.Size = New System.Drawing.Size(102, 21)
         Me.LstPipeDisplay5.TabIndex = 2
         '
@@ -418,9 +418,9 @@ Partial Class PipeResult
         Me.LstPipeDisplay4.Location = New System.Drawing.Point(252, 114)
         Me.LstPipeDisplay4.Margin = New System.Windows.Forms.Padding(0)
         Me.LstPipeDisplay4.Name = "LstPipeDisplay4"
-        Me.LstPipeDisplay4.Name1 = "1/4"""
-        Me.LstPipeDisplay4.Name2 = "20"
-        Me.LstPipeDisplay4.Name3 = "액"
+        Me.LstPipeDisplay4.Diameter = "1/4"""
+        Me.LstPipeDisplay4.Length = "20"
+        Me.LstPipeDisplay4.Line = "액"
         Me.LstPipeDisplay4.Size = New System.Drawing.Size(102, 21)
         Me.LstPipeDisplay4.TabIndex = 2
         '
@@ -431,9 +431,9 @@ Partial Class PipeResult
         Me.LstPipeDisplay3.Location = New System.Drawing.Point(252, 95)
         Me.LstPipeDisplay3.Margin = New System.Windows.Forms.Padding(0)
         Me.LstPipeDisplay3.Name = "LstPipeDisplay3"
-        Me.LstPipeDisplay3.Name1 = "1/4"""
-        Me.LstPipeDisplay3.Name2 = "20"
-        Me.LstPipeDisplay3.Name3 = "액"
+        Me.LstPipeDisplay3.Diameter = "1/4"""
+        Me.LstPipeDisplay3.Length = "20"
+        Me.LstPipeDisplay3.Line = "액"
         Me.LstPipeDisplay3.Size = New System.Drawing.Size(102, 21)
         Me.LstPipeDisplay3.TabIndex = 2
         '

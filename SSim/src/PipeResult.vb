@@ -103,7 +103,7 @@ Public Class PipeResult
                 pipelist.Add(p)
                 Me.lstpipe(index).Visible = True
                 Me.lstpipe(index).SetPipe(p)
-                Me.lstpipe(index).Name3 = "L"
+                Me.lstpipe(index).Line = "L"
                 index = index + 1
             Next
         End If
@@ -115,7 +115,7 @@ Public Class PipeResult
                 Me.lstpipe(index).Visible = True
 
                 Me.lstpipe(index).SetPipe(p)
-                Me.lstpipe(index).Name3 = "G"
+                Me.lstpipe(index).Line = "G"
                 index = index + 1
             Next
         End If

@@ -17,47 +17,47 @@ Partial Class lstPipeDisplay
 
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.lbl1 = New System.Windows.Forms.Label
-        Me.lbl2 = New System.Windows.Forms.Label
-        Me.lbl3 = New System.Windows.Forms.Label
+        Me.lblDiameter = New System.Windows.Forms.Label
+        Me.lblLength = New System.Windows.Forms.Label
+        Me.lblLine = New System.Windows.Forms.Label
         Me.SuspendLayout()
         '
-        'lbl1
+        'lblDiameter
         '
-        Me.lbl1.Location = New System.Drawing.Point(0, 0)
-        Me.lbl1.Name = "lbl1"
-        Me.lbl1.Size = New System.Drawing.Size(40, 21)
-        Me.lbl1.TabIndex = 0
-        Me.lbl1.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
+        Me.lblDiameter.Location = New System.Drawing.Point(0, 0)
+        Me.lblDiameter.Name = "lblDiameter"
+        Me.lblDiameter.Size = New System.Drawing.Size(40, 21)
+        Me.lblDiameter.TabIndex = 0
+        Me.lblDiameter.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
-        'lbl2
+        'lblLength
         '
-        Me.lbl2.Location = New System.Drawing.Point(40, 0)
-        Me.lbl2.Name = "lbl2"
-        Me.lbl2.Size = New System.Drawing.Size(34, 21)
-        Me.lbl2.TabIndex = 1
-        Me.lbl2.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
+        Me.lblLength.Location = New System.Drawing.Point(40, 0)
+        Me.lblLength.Name = "lblLength"
+        Me.lblLength.Size = New System.Drawing.Size(34, 21)
+        Me.lblLength.TabIndex = 1
+        Me.lblLength.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
-        'lbl3
+        'lblLine
         '
-        Me.lbl3.Location = New System.Drawing.Point(74, 0)
-        Me.lbl3.Name = "lbl3"
-        Me.lbl3.Size = New System.Drawing.Size(28, 21)
-        Me.lbl3.TabIndex = 2
-        Me.lbl3.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
+        Me.lblLine.Location = New System.Drawing.Point(74, 0)
+        Me.lblLine.Name = "lblLine"
+        Me.lblLine.Size = New System.Drawing.Size(28, 21)
+        Me.lblLine.TabIndex = 2
+        Me.lblLine.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
         'lstPipeDisplay
         '
-        Me.Controls.Add(Me.lbl1)
-        Me.Controls.Add(Me.lbl2)
-        Me.Controls.Add(Me.lbl3)
+        Me.Controls.Add(Me.lblDiameter)
+        Me.Controls.Add(Me.lblLength)
+        Me.Controls.Add(Me.lblLine)
         Me.Name = "lstPipeDisplay"
         Me.Size = New System.Drawing.Size(102, 21)
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents lbl1 As System.Windows.Forms.Label
-    Friend WithEvents lbl2 As System.Windows.Forms.Label
-    Friend WithEvents lbl3 As System.Windows.Forms.Label
+    Friend WithEvents lblDiameter As System.Windows.Forms.Label
+    Friend WithEvents lblLength As System.Windows.Forms.Label
+    Friend WithEvents lblLine As System.Windows.Forms.Label
 
 End Class

@@ -3,35 +3,35 @@
 ''' </summary>
 Public Class lstPipeDisplay
 
-    Public Property Name1() As String
+    Public Property Diameter() As String
         Get
-            Return lbl1.Text
+            Return lblDiameter.Text
         End Get
         Set(ByVal value As String)
-            lbl1.Text = value
+            lblDiameter.Text = value
         End Set
     End Property
 
-    Public Property Name2() As String
+    Public Property Length() As String
         Get
-            Return lbl2.Text
+            Return lblLength.Text
         End Get
         Set(ByVal value As String)
-            lbl2.Text = value
+            lblLength.Text = value
         End Set
     End Property
 
-    Public Property Name3() As String
+    Public Property Line() As String
         Get
-            Return lbl3.Text
+            Return lblLine.Text
         End Get
         Set(ByVal value As String)
-            lbl3.Text = value
+            lblLine.Text = value
         End Set
     End Property
 
     Public Sub SetPipe(ByVal p As CXPipe)
-        Name1 = p.Name
-        Name2 = p.length.ToString()
+        Diameter = p.Name
+        Length = p.length.ToString()
     End Sub
 End Class
