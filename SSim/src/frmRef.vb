@@ -518,7 +518,7 @@ Public Class frmRef
             CurDB.root.Nodes.Add(IdNode)
         Next
 
-        Dim RefCamount As Single = 0
+        Dim StandardCharge As Single = 0
 
         For Each node As CXNode In CurDB.root.Nodes
             Select Case node.Type
@@ -533,18 +533,18 @@ Public Class frmRef
                             ' every load rather than taken from the file.
                             assy.SetRefCharge += pipe.refratio * pipe.length
                         Next
-                        RefCamount = RefCamount + assy.SetRefCharge
+                        StandardCharge = StandardCharge + assy.SetRefCharge
                 Next
                 Case Else
                     ' Nodes other than pipe groups contribute the charge already stored on them.
-                    RefCamount = RefCamount + node.SetRefCharge
+                    StandardCharge = StandardCharge + node.SetRefCharge
             End Select
 
 
         Next
 
 
-        dvmData.SetRefCharge.value = RefCamount
+        dvmData.SetRefCharge.value = StandardCharge
         ' The simulator is built once around dvmData, and later loads reuse it. dvmData is never
         ' reassigned in this form.
         If CondSim Is Nothing Then
@@ -827,9 +827,9 @@ Public Class frmRef
             Const nObject As Integer = 2
             Const nData As Integer = 5
 
-            Dim Node As DeviceUnit = ServiceManager.DeviceUnitService.GetDeviceGroup("OutdoorUnit")(0)
+            Dim outdoorUnit As DeviceUnit = ServiceManager.DeviceUnitService.GetDeviceGroup("OutdoorUnit")(0)
 
-            Dim datas As Dictionary(Of String, DataEntity) = Node.DataEntities
+            Dim datas As Dictionary(Of String, DataEntity) = outdoorUnit.DataEntities
 
             ' A missing key returns -999, which matches none of the result codes below, so the
             ' labels keep their previous text on that tick.
