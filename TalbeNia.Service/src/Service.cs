@@ -724,26 +724,26 @@ namespace TalbeNia.Service
         {
             lock(DevicesLock)
             { 
-                string itemAddress = dataEntity.DeviceType; 
-                int itemNum = (int)_deviceCategory.ChildRules[itemAddress].ChildRules["Min"].Value;
+                string deviceType = dataEntity.DeviceType; 
+                int addressOffset = (int)_deviceCategory.ChildRules[deviceType].ChildRules["Min"].Value;
 
-                DeviceUnit thisState = new DeviceUnit(dataEntity.SenderAddress, itemNum, itemAddress);
+                DeviceUnit deviceUnit = new DeviceUnit(dataEntity.SenderAddress, addressOffset, deviceType);
                 // Display content is built before the gadget entities are collected, so
                 // StoreGadgetEntity sees the entities just created for this address.
-                ServiceManager.DisplayService.GenerateDeviceContent(thisState);
-                StoreGadgetEntity(thisState);
+                ServiceManager.DisplayService.GenerateDeviceContent(deviceUnit);
+                StoreGadgetEntity(deviceUnit);
                 // Add throws if the address already exists, so callers check HasDevice first.
-                _devices.Add(dataEntity.SenderAddress, thisState);
+                _devices.Add(dataEntity.SenderAddress, deviceUnit);
 
-                if (_deviceGroups.ContainsKey(itemAddress) == false)
+                if (_deviceGroups.ContainsKey(deviceType) == false)
                 {
-                    _deviceGroups.Add(itemAddress, new List<DeviceUnit>());
+                    _deviceGroups.Add(deviceType, new List<DeviceUnit>());
                 }
-                _deviceGroups[itemAddress].Add(thisState);
+                _deviceGroups[deviceType].Add(deviceUnit);
                 // Re-sorted on every insert so each group stays in ascending address order.
-                _deviceGroups[itemAddress].Sort(CompareDeviceUnit);
+                _deviceGroups[deviceType].Sort(CompareDeviceUnit);
 
-                return thisState;
+                return deviceUnit;
             }
         }
 
