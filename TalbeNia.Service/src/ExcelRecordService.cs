@@ -82,12 +82,12 @@ namespace TalbeNia.Service
 			_timer = new System.Windows.Forms.Timer();
 			// The setting is in seconds. With the default of 10, the timer fires every 10000 ms.
 			_timer.Interval = ServiceManager.ConfigService.GetExcelRecordInterval() * 1000;
-			_timer.Tick +=new EventHandler(_winTimer_Tick);
+			_timer.Tick +=new EventHandler(_timer_Tick);
 
 			_timer.Start();
 		}
 
-		void _winTimer_Tick(object sender, EventArgs e)
+		void _timer_Tick(object sender, EventArgs e)
 		{
 			if (ServiceManager.DeviceUnitService.Devices.Values.Count == 0) return;
 			
@@ -246,7 +246,7 @@ namespace TalbeNia.Service
 
 			_timer.Stop();
 
-			_timer.Tick -=new EventHandler(_winTimer_Tick);
+			_timer.Tick -=new EventHandler(_timer_Tick);
 
 			if (_readOnlyFileLock != null)
 			{

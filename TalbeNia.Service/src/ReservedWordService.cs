@@ -21,7 +21,7 @@ namespace TalbeNia.Service
         {
             _sumOfEntityValuesDictionary = new Dictionary<string, Dictionary<int, double>>();
 
-            ServiceManager.CommunicationService.PacketReceived += new EventHandler<PacketReceivedEventArgs>(_communicator_PacketReceived);
+            ServiceManager.CommunicationService.PacketReceived += new EventHandler<PacketReceivedEventArgs>(CommunicationService_PacketReceived);
             ServiceManager.DeviceUnitService.DeviceAdded += new EventHandler<DeviceAddedEventArgs>(DeviceUnitService_DeviceAdded);
         }
 
@@ -62,7 +62,7 @@ namespace TalbeNia.Service
             UpdateDeviceTotalNum(e.Address, e.TimeStamp);
         }
 
-        void _communicator_PacketReceived(object sender, PacketReceivedEventArgs e)
+        void CommunicationService_PacketReceived(object sender, PacketReceivedEventArgs e)
         {
             int senderAddress = e.SenderAddress;
             int destAddress = e.DestAddress;
