@@ -191,7 +191,7 @@ namespace TalbeNia.Service
 			if (path == null)
 			{
 				string myDoc = Environment.GetFolderPath(System.Environment.SpecialFolder.Personal);
-				path = (string)myDoc + @"\S-NET pro\RecordData";
+				path = myDoc + @"\S-NET pro\RecordData";
 
 				SetRecordFolderPath(path);
             }
@@ -514,7 +514,7 @@ namespace TalbeNia.Service
             string path = GetRecordFolderPath();
 
             long currentSize = 0;
-            long sizeThreshhold = (long)(sizeLimit * 1024 * 1024);
+            long sizeThreshhold = sizeLimit * 1024 * 1024;
 
             string[] fileList = Directory.GetFiles(path, "*.*", SearchOption.AllDirectories);
 

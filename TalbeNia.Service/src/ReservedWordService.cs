@@ -121,7 +121,7 @@ namespace TalbeNia.Service
                     // gives 1.3 + 2.0 = 3.3.
                     foreach (double eachValue in _sumOfEntityValuesDictionary[dataEntity.ID].Values)
                     {
-                        keyValue = (double)eachValue;
+                        keyValue = eachValue;
                         keyValueString = keyValue.ToString("0.#");
                         sum = sum + Convert.ToDouble(keyValueString);
                     }
