@@ -223,8 +223,7 @@ namespace TalbeNia.Service
                 
                 if (r.ProtocolID != string.Empty)
                 {
-                    string ret = GetOptionData(r.ProtocolID);
-                    r.Value = ret;
+                    r.Value = GetOptionData(r.ProtocolID);
                 }
             }
 
@@ -250,8 +249,7 @@ namespace TalbeNia.Service
             {
                 if (row.ProtocolID != string.Empty)
                 {
-                    string ret = GetOptionData(row.ProtocolID);
-                    row.Value = ret;                                            
+                    row.Value = GetOptionData(row.ProtocolID);
                 }
             }
         }
@@ -259,10 +257,9 @@ namespace TalbeNia.Service
         //Indoor Unit Info DataTable 초기화
         public void SetIndoorInfoTable()
         {
-            DataTable tempTable = _dataSet.IndoorInfoTable;
             // Rows are rebuilt from the device units currently known, so rows added by DeviceAdded
             // earlier are dropped.
-            tempTable.Rows.Clear();
+            _dataSet.IndoorInfoTable.Rows.Clear();
             List<DeviceUnit> idList = ServiceManager.DeviceUnitService.GetDeviceGroup("IndoorUnit");
             if (idList != null)
             {
@@ -276,8 +273,7 @@ namespace TalbeNia.Service
         //Outdoor Unit Info DataTable 초기화
         public void SetOutdoorInfoTable()
         {
-            DataTable tempTable = _dataSet.OutdoorInfoTable;
-            tempTable.Rows.Clear();
+            _dataSet.OutdoorInfoTable.Rows.Clear();
             List<DeviceUnit> odList = ServiceManager.DeviceUnitService.GetDeviceGroup("OutdoorUnit");
             if (odList != null)
             {
@@ -304,8 +300,6 @@ namespace TalbeNia.Service
         {
             if (e.DataEntity.DeviceType == "OutdoorUnit")
             {
-                int offset = 200;
-                int odAddr = e.DataEntity.SenderAddress - offset;
                 FillTestRunResultDataTable();
                 if (TestRunResultDataTableUpdated != null)
                 {
@@ -480,15 +474,14 @@ namespace TalbeNia.Service
         private string ExtractProtocolID(string protocolID)
         {
             string keyStr = "AutoCheck_";
-            string temp = protocolID;
 
-            if (temp.Contains(keyStr))
+            if (protocolID.Contains(keyStr))
             {
-                int index = temp.IndexOf(keyStr);
+                int index = protocolID.IndexOf(keyStr);
                 // The substring starts at the prefix length, not at the match position, so
                 // "AutoCheck_Dsh" becomes "Dsh".
                 index = keyStr.Length;
-                protocolID = temp.Substring(index);
+                protocolID = protocolID.Substring(index);
             }
 
             return protocolID;
@@ -502,12 +495,11 @@ namespace TalbeNia.Service
 
             if (entityID.Contains(keyStr))
             {
-                string temp = entityID;
-                int index = temp.IndexOf(keyStr);
+                int index = entityID.IndexOf(keyStr);
                 // As in ExtractProtocolID, the prefix length is the cut point, so stored keys
                 // carry no "AutoCheck_" prefix.
                 index = keyStr.Length;
-                entityID = temp.Substring(index);
+                entityID = entityID.Substring(index);
             }            
 
             int addr = e.DataEntity.SenderAddress;
@@ -526,8 +518,7 @@ namespace TalbeNia.Service
         //Outdoor Report 데이터 Key로 얻기
         public string GetOutdoorData(int outdoorAddr, string key)
         {
-            ReportOutdoorData outdoor = new ReportOutdoorData();
-            outdoor = GetOutdoor(outdoorAddr);
+            ReportOutdoorData outdoor = GetOutdoor(outdoorAddr);
 
             // Unknown addresses give "-", the same placeholder used for missing option data.
             if (outdoor != null)
