@@ -111,8 +111,8 @@ namespace TalbeNia.Service
             {
                 // Outdoor labels count from one, so address 200 becomes "Unit 1" and 203 becomes
                 // "Unit 4".
-                string temp = "Unit " + (e.Address - 199).ToString();
-                _dataSet.OutdoorInfoTable.AddOutdoorInfoTableRow(temp, "", 
+                string label = "Unit " + (e.Address - 199).ToString();
+                _dataSet.OutdoorInfoTable.AddOutdoorInfoTableRow(label, "", 
                                                                     GetOutdoorData(e.Address, "SerialNumber"), 
                                                                     GetOutdoorData(e.Address, "Switch"), 
                                                                     GetOutdoorData(e.Address, "Outdoor_MicomVersion"), 
@@ -260,10 +260,10 @@ namespace TalbeNia.Service
             // Rows are rebuilt from the device units currently known, so rows added by DeviceAdded
             // earlier are dropped.
             _dataSet.IndoorInfoTable.Rows.Clear();
-            List<DeviceUnit> idList = ServiceManager.DeviceUnitService.GetDeviceGroup("IndoorUnit");
-            if (idList != null)
+            List<DeviceUnit> indoorUnits = ServiceManager.DeviceUnitService.GetDeviceGroup("IndoorUnit");
+            if (indoorUnits != null)
             {
-                foreach (DeviceUnit unit in idList)
+                foreach (DeviceUnit unit in indoorUnits)
                 {                  
                     _dataSet.IndoorInfoTable.AddIndoorInfoTableRow(string.Format("{0:D2}", unit.Address), "", "");                    
                 }
@@ -274,15 +274,15 @@ namespace TalbeNia.Service
         public void SetOutdoorInfoTable()
         {
             _dataSet.OutdoorInfoTable.Rows.Clear();
-            List<DeviceUnit> odList = ServiceManager.DeviceUnitService.GetDeviceGroup("OutdoorUnit");
-            if (odList != null)
+            List<DeviceUnit> outdoorUnits = ServiceManager.DeviceUnitService.GetDeviceGroup("OutdoorUnit");
+            if (outdoorUnits != null)
             {
-                string tempChar;
-                foreach (DeviceUnit unit in odList)
+                string label;
+                foreach (DeviceUnit unit in outdoorUnits)
                 {
                     // Assumes outdoor addresses start at 200; address 201 gives "Unit 2".
-                    tempChar = "Unit " + (unit.Address - 199).ToString();
-                    _dataSet.OutdoorInfoTable.AddOutdoorInfoTableRow(tempChar, "", 
+                    label = "Unit " + (unit.Address - 199).ToString();
+                    _dataSet.OutdoorInfoTable.AddOutdoorInfoTableRow(label, "", 
                                                                         GetOutdoorData(unit.Address, "SerialNumber"), 
                                                                         GetOutdoorData(unit.Address, "Switch"), 
                                                                         GetOutdoorData(unit.Address, "Outdoor_MicomVersion"), 
