@@ -211,7 +211,7 @@ namespace TalbeNia.Service
 
 		private Metric GetMetric()
 		{
-			Metric um = new Metric();
+			Metric metric = new Metric();
 
 			object obj = ConfigurationRegistry.GetData("SetInfo", "Metric");
 
@@ -219,14 +219,14 @@ namespace TalbeNia.Service
 			// default is saved.
 			if (obj == null || Metric.Deserialize(obj as string) == null)
 			{
-				ConfigurationRegistry.SetData("SetInfo", "Metric", um.Serialize());
+				ConfigurationRegistry.SetData("SetInfo", "Metric", metric.Serialize());
 			}
 			else
 			{
-				um = Metric.Deserialize(obj as string);
+				metric = Metric.Deserialize(obj as string);
 			}
 
-			return um;
+			return metric;
 		}
 
 		private void SetMetric(Metric metric)
@@ -430,7 +430,7 @@ namespace TalbeNia.Service
             
             foreach (string fileName in fileNames)
             {
-                bool newADD = false;
+                bool addedToCategory = false;
                 Project project = Project.Parse(Application.StartupPath, fileName);
                 if (project == null) continue;
 
@@ -448,12 +448,12 @@ namespace TalbeNia.Service
                     {
                         if (category.CategoryName == project.Category)
                         {
-                            newADD = true;
+                            addedToCategory = true;
                             category.Projects.Add(project);
                         }
                     }
 
-                    if (!newADD)
+                    if (!addedToCategory)
                     {
                         ProjectCategory category = new ProjectCategory();
                         category.CategoryName = project.Category;
@@ -605,7 +605,7 @@ namespace TalbeNia.Service
             return (string)ConfigurationRegistry.GetData("SetInfo", "Version");
         }
 
-        private void SetLastInstalledVersion(string _version)
+        private void SetLastInstalledVersion(string version)
         {
             string naviKey = "Software\\S-NET pro\\SetInfo";
 
@@ -616,7 +616,7 @@ namespace TalbeNia.Service
                 thisKey = Registry.CurrentUser.CreateSubKey(naviKey);
             }
 
-            thisKey.SetValue("Version", _version);
+            thisKey.SetValue("Version", version);
             thisKey.Close();
         }
     }
