@@ -120,15 +120,15 @@ namespace TalbeNia.Service
                     // The code is little-endian. For example, 0x2D, 0x02 gives 45 + 2 * 256 = 557,
                     // shown as "E557".
                     Code += ((Convert.ToInt32(e.Packet[i + 2]) * 256));
-                    EepromHistory his = new EepromHistory();
-                    int temp = Convert.ToInt32(e.Packet[i]);
+                    EepromHistory history = new EepromHistory();
+                    int addressValue = Convert.ToInt32(e.Packet[i]);
 
                     // The address is shown in hex without padding, so byte 16 becomes "10" and
                     // byte 5 becomes "5".
-                    his.Address = temp.ToString("X");
-                    his.ErrorCode = "E" + Code.ToString();
+                    history.Address = addressValue.ToString("X");
+                    history.ErrorCode = "E" + Code.ToString();
 
-                    _eepromHistories.Add(his);
+                    _eepromHistories.Add(history);
                 }
                 ServiceManager.CommunicationService.ReceivePacketType = ReceivePacketType.GeneralPacket;
                 ServiceManager.CommunicationService.SendKeyOperationHistory();

@@ -66,11 +66,11 @@ namespace TalbeNia.Service
         private int GetAddress(String name)
         {
             int index = name.IndexOf(" ");
-            string add = name.Substring(index + 1, name.Length - index - 1);
+            string addressText = name.Substring(index + 1, name.Length - index - 1);
             int address;
             // A non-numeric suffix leaves address at 0, so such names sort ahead of every numbered
             // name of the same type.
-            int.TryParse(add, out address);
+            int.TryParse(addressText, out address);
             return address;
         }
     }
@@ -502,7 +502,7 @@ namespace TalbeNia.Service
 
             RecentlyUsedFileInfo fileItem = new RecentlyUsedFileInfo(fileName);
 
-            bool inFound = false;
+            bool found = false;
             foreach (RecentlyUsedFileInfo item in _recentlyUsedList)
             {
                 if (fileItem.CompareTo(item) == true)
@@ -512,12 +512,12 @@ namespace TalbeNia.Service
                     _recentlyUsedList.Remove(item);
                     _recentlyUsedList.Insert(0, item);
 
-                    inFound = true;
+                    found = true;
                     break;
                 }
             }
 
-            if (inFound == false)
+            if (found == false)
             {
                 _recentlyUsedList.Insert(0, fileItem);
 
