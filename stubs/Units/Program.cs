@@ -276,14 +276,14 @@ namespace TalbeNia.Units
         {
             foreach (Unit unit in _units)
             {
-                foreach (object[] d in _drifts)
+                foreach (object[] drift in _drifts)
                 {
                     object value;
-                    if (unit.Values.TryGetValue((string)d[0], out value))
+                    if (unit.Values.TryGetValue((string)drift[0], out value))
                     {
-                        double step = (double)d[3] * (2 * _random.NextDouble() - 1);
-                        double v = Math.Max((double)d[1], Math.Min((double)d[2], Convert.ToDouble(value) + step));
-                        unit.Values[(string)d[0]] = Math.Round(v, 1);
+                        double step = (double)drift[3] * (2 * _random.NextDouble() - 1);
+                        double drifted = Math.Max((double)drift[1], Math.Min((double)drift[2], Convert.ToDouble(value) + step));
+                        unit.Values[(string)drift[0]] = Math.Round(drifted, 1);
                     }
                 }
             }

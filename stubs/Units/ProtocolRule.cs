@@ -50,10 +50,10 @@ namespace TalbeNia.Units
             }
 
             long raw;
-            string text2 = value as string;
-            if (text2 != null)
+            string valueText = value as string;
+            if (valueText != null)
             {
-                raw = Items.TryGetValue(text2, out raw) ? raw : long.Parse(text2, CultureInfo.InvariantCulture);
+                raw = Items.TryGetValue(valueText, out raw) ? raw : long.Parse(valueText, CultureInfo.InvariantCulture);
             }
             else if (Type == "BOOL")
             {
