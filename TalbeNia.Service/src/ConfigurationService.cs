@@ -213,17 +213,17 @@ namespace TalbeNia.Service
 		{
 			Metric metric = new Metric();
 
-			object obj = ConfigurationRegistry.GetData("SetInfo", "Metric");
+			object storedValue = ConfigurationRegistry.GetData("SetInfo", "Metric");
 
 			// A missing or unreadable stored value is replaced with a default Metric, and that
 			// default is saved.
-			if (obj == null || Metric.Deserialize(obj as string) == null)
+			if (storedValue == null || Metric.Deserialize(storedValue as string) == null)
 			{
 				ConfigurationRegistry.SetData("SetInfo", "Metric", metric.Serialize());
 			}
 			else
 			{
-				metric = Metric.Deserialize(obj as string);
+				metric = Metric.Deserialize(storedValue as string);
 			}
 
 			return metric;
@@ -238,16 +238,16 @@ namespace TalbeNia.Service
         {
             int result = 10;
 
-            object obj = ConfigurationRegistry.GetData("SetInfo", "ExcelRecordInterval");
+            object storedValue = ConfigurationRegistry.GetData("SetInfo", "ExcelRecordInterval");
 
-            if (obj == null)
+            if (storedValue == null)
             {
                 ConfigurationRegistry.SetData("SetInfo", "ExcelRecordInterval", result);
             }
             else
             {
                 // The stored value must be an int. Any other stored type makes this cast throw.
-                result = (int)obj;
+                result = (int)storedValue;
             }
 
             return result;
@@ -267,15 +267,15 @@ namespace TalbeNia.Service
         {
             int result = 500;
 
-            object obj = ConfigurationRegistry.GetData("SetInfo", "RecordFolderSize");
+            object storedValue = ConfigurationRegistry.GetData("SetInfo", "RecordFolderSize");
 
-            if (obj == null)
+            if (storedValue == null)
             {
                 ConfigurationRegistry.SetData("SetInfo", "RecordFolderSize", result);
             }
             else
             {
-                result = (int)obj;
+                result = (int)storedValue;
             }
 
             return result;
@@ -295,9 +295,9 @@ namespace TalbeNia.Service
         {
             bool result = true;
 
-            object obj = ConfigurationRegistry.GetData("SetInfo", "AutoRecord");
+            object storedValue = ConfigurationRegistry.GetData("SetInfo", "AutoRecord");
 
-            if (obj == null)
+            if (storedValue == null)
             {
                 ConfigurationRegistry.SetData("SetInfo", "AutoRecord", result);
             }
@@ -305,7 +305,7 @@ namespace TalbeNia.Service
             {
                 // The stored value is read back as a string such as "True" or "False"; any other
                 // text makes bool.Parse throw.
-                result = bool.Parse((string)obj);
+                result = bool.Parse((string)storedValue);
             }
 
             return result;
@@ -320,15 +320,15 @@ namespace TalbeNia.Service
         {
             bool result = false;
 
-            object obj = ConfigurationRegistry.GetData("SetInfo", "PassiveMode");
+            object storedValue = ConfigurationRegistry.GetData("SetInfo", "PassiveMode");
 
-            if (obj == null)
+            if (storedValue == null)
             {
                 ConfigurationRegistry.SetData("SetInfo", "PassiveMode", result);
             }
             else
             {
-                result = bool.Parse((string)obj);
+                result = bool.Parse((string)storedValue);
             }
 
             return result;
