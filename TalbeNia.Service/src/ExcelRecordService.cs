@@ -107,20 +107,20 @@ namespace TalbeNia.Service
 					dSheet = _sortedSheets[key];
 					colIndex = 1;
 
-                    foreach (GadgetEntity encapValue in device.GadgetEntities)
+                    foreach (GadgetEntity entity in device.GadgetEntities)
 					{
                         // Doubles are stored as numbers rounded to one decimal place, so 23.456
                         // becomes 23.5. Everything else, including a null value, is stored as the
                         // entity's text.
-                        if (encapValue.Value != null && encapValue.Value.GetType() == typeof(double))
+                        if (entity.Value != null && entity.Value.GetType() == typeof(double))
                         {
-                            double val = (double)encapValue.Value;
+                            double val = (double)entity.Value;
                             val = Math.Round(val, 1);
                             dSheet[_rowCount, colIndex++].Value = val;
                             continue;
                         }
                         
-                        dSheet[_rowCount, colIndex++].Value = encapValue.ToString();						
+                        dSheet[_rowCount, colIndex++].Value = entity.ToString();						
 					}
 
                     XLStyle style = new XLStyle(_workBook);
@@ -193,7 +193,7 @@ namespace TalbeNia.Service
 			int index = 1;
 			XLColumn itemColumn;
 
-            foreach (GadgetEntity encap in thisDeviceUnit.GadgetEntities)
+            foreach (GadgetEntity entity in thisDeviceUnit.GadgetEntities)
 			{
 				itemColumn = new XLColumn();
 				itemColumn.Style = GetContentStyle();
@@ -201,7 +201,7 @@ namespace TalbeNia.Service
 
 				currentSheet.Columns.Add(itemColumn);
 
-				currentSheet[0, index].Value = encap.Name;
+				currentSheet[0, index].Value = entity.Name;
 				currentSheet[0, index].Style = GetHeaderStyle();
 
 				index++;
