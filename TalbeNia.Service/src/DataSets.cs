@@ -2,10 +2,6 @@ using System;
 using System.Collections;
 using System.Data;
 
-namespace TalbeNia.Shared.DB
-{
-}
-
 namespace TalbeNia.Shared
 {
     /// <summary>

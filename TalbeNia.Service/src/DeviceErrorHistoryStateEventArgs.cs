@@ -2,7 +2,6 @@ using System;
 using TalbeNia.Service;
 using TalbeNia.Shared;
 using System.Windows.Forms;
-using TalbeNia.Shared.DB;
 
 namespace TalbeNia.Service
 {

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using TalbeNia.Shared;
 using System.Windows.Forms;
 using System.Globalization;
-using TalbeNia.Shared.DB;
 using TalbeNia.Shared.Gadget;
 
 namespace TalbeNia.Service
