@@ -37,13 +37,13 @@ namespace TalbeNia.Service
             {
                 foreach (GadgetBase g in f.ChildGadgets)
                 {
-                    foreach (GadgetEntity e in g.GadgetEntities)
+                    foreach (GadgetEntity entity in g.GadgetEntities)
                     {
                         // Only display entities named "#SUM_<id>" get a running sum; the stripped
                         // id is the key.
-                        if (e.ProtocolID.ProtocolID.Contains("#SUM_"))
+                        if (entity.ProtocolID.ProtocolID.Contains("#SUM_"))
                         {
-                            entityID = e.ProtocolID.ProtocolID.Replace("#SUM_", "");
+                            entityID = entity.ProtocolID.ProtocolID.Replace("#SUM_", "");
                             // Skips ids still holding '#', such as "#SUM_#COMM_SND_<type>", which
                             // are computed from device counters instead.
                             if (!_sumOfEntityValuesDictionary.ContainsKey(entityID) && !entityID.Contains("#"))
