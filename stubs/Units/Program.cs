@@ -377,10 +377,10 @@ namespace TalbeNia.Units
                         answers.Add(Answer(block));
                         for (int i = 0; i < _errorHistory.Length; i++)
                         {
-                            int[] e = _errorHistory[i];
-                            if ((block == 0x11 && e[0] >= 0xC8 && e[0] <= 0xCF) || (block == 0x31 && (e[0] < 0xC8 || e[0] > 0xCF)))
+                            int[] error = _errorHistory[i];
+                            if ((block == 0x11 && error[0] >= 0xC8 && error[0] <= 0xCF) || (block == 0x31 && (error[0] < 0xC8 || error[0] > 0xCF)))
                             {
-                                answers.AddRange(RecordFrames(_errorTimes[i], e[1], e[0], e[3], _recordKeys));
+                                answers.AddRange(RecordFrames(_errorTimes[i], error[1], error[0], error[3], _recordKeys));
                             }
                         }
                     }
@@ -404,10 +404,10 @@ namespace TalbeNia.Units
                         data[0] = (byte)(count | (i + 2 >= _errorHistory.Length ? 0x80 : 0));
                         for (int j = 0; j < count; j++)
                         {
-                            int[] e = _errorHistory[i + j];
-                            data[1 + 3 * j] = (byte)e[0];
-                            data[2 + 3 * j] = (byte)e[1];
-                            data[3 + 3 * j] = (byte)(e[1] >> 8);
+                            int[] error = _errorHistory[i + j];
+                            data[1 + 3 * j] = (byte)error[0];
+                            data[2 + 3 * j] = (byte)error[1];
+                            data[3 + 3 * j] = (byte)(error[1] >> 8);
                         }
                         answers.Add(Frame(_outdoor.Address, ToolAddress, command, data));
                     }
