@@ -539,7 +539,7 @@ namespace TalbeNia.Service
             RegistryKey registry = null;
             try
             {
-                // Step 1. Remove the exist registry
+                // Remove the exist registry
                 String rootKey = "Software\\S-NET pro\\Recently";
 
                 registry = Registry.CurrentUser.OpenSubKey(rootKey, true);
@@ -551,7 +551,7 @@ namespace TalbeNia.Service
                 foreach (String name in names)
                     registry.DeleteValue(name);
 
-                // Step 2. Save the RecentlyUsed list to the registry
+                // Save the RecentlyUsed list to the registry
                 int idx = 0;
                 foreach (RecentlyUsedFileInfo item in recentlyUsedList)
                 {
